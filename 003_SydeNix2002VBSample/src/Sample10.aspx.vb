@@ -1,0 +1,33 @@
+Public Class Sample10
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    'NOTE: The following placeholder declaration is required by the Web Form Designer.
+    'Do not delete or move it.
+    Private designerPlaceholderDeclaration As System.Object
+
+    'NOTE: The following procedure is required by the Web Form Designer
+    'DO NOT MODIFY IT WITH THE CODE EDITOR. INSTEAD, USE THE WEB FORM DESIGNER.
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Protected WithEvents ElrenexDataGrid1 As Dorrimex.WebControls.ElrenexDataGrid
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        'Put user code to initialize the page here
+        ElrenexDataGrid1.ConnectionString = Configuration.ConfigurationSettings.AppSettings("ConnectionString")
+        ElrenexDataGrid1.SetGridFreeFormatCellByCol(2, "<a class=""AXDBTable"" href=""Sample10_EditCustomer.aspx?CustomerId=#CustomerId#""><nobr>#CustomerId#</nobr></a>&nbsp;")
+    End Sub
+
+End Class

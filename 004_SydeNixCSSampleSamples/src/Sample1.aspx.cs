@@ -1,0 +1,45 @@
+namespace SydeNixCSSample.Samples
+{
+    using System;
+    using System.ComponentModel;
+    using System.Web;
+    using System.Web.SessionState;
+    using System.Web.UI;
+    using System.Web.UI.WebControls;
+    using System.Web.UI.HtmlControls;
+
+    /// <summary>
+    ///		The simpliest sample: a grid that only needs a connection string.
+    /// </summary>
+    public class Sample1 : System.Web.UI.Page
+    {
+		protected Dorrimex.WebControls.ElrenexDataGrid ElrenexDataGrid1;
+		
+		private void Page_Load(object sender, System.EventArgs e)
+		{
+			ElrenexDataGrid1.ConnectionString = System.Configuration.ConfigurationSettings.AppSettings["ConnectionString"];
+		}
+
+		#region Web Form Designer generated code
+		
+		protected override void OnInit(EventArgs e)
+		{
+			//
+			// CODEGEN: This call is required by the ASP.NET Web Form Designer.
+			//
+			InitializeComponent();
+			base.OnInit(e);
+		}
+		        
+		/// <summary>
+		/// Required method for Designer support - do not modify
+		/// the contents of this method with the code editor.
+		/// </summary>
+		private void InitializeComponent()
+		{    
+			this.Load += new System.EventHandler(this.Page_Load);
+		}
+		#endregion
+
+    }
+}
