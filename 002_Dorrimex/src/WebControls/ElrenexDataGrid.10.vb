@@ -23,6 +23,22 @@ Namespace WebControls
 		End Function
 
 		''' <summary>
+		''' The row's EditPrimaryKeys values as they are, joined by commas; without
+		''' EditPrimaryKeys, the value of the first data column. SelectRowClick passes this on.
+		''' </summary>
+		Private Function GetRowPKValues(ByVal row As DataRow) As String
+			If mstrEditPrimaryKeys = "" Then
+				Return row.Item(0).ToString()
+			End If
+			Dim arrPK() As String = Split(mstrEditPrimaryKeys, ",")
+			Dim i As Integer
+			For i = 0 To UBound(arrPK)
+				arrPK(i) = row.Item(Trim(arrPK(i))).ToString()
+			Next
+			Return Join(arrPK, ",")
+		End Function
+
+		''' <summary>
 		''' rCount returns the number of data rows written.
 		''' </summary>
 		Private Sub RenderDataGridRows(ByRef rCount As Integer)
@@ -137,10 +153,14 @@ Namespace WebControls
 							vField = GridDisplayFieldName(ColI)
 						Else
 							COrderByFunc = "__axporderby(this, '" & mvarTag & "','" & ColI & "',"
+							' A column with a SortExpression posts the expression instead of its number.
+							If GridColumns(ColI).SortExpression <> "" Then
+								COrderByFunc = "__axporderby(this, '" & mvarTag & "','" & EncodeScriptArg(GridColumns(ColI).SortExpression) & "',"
+							End If
 							' The sort column is matched either by its number or by its name,
 							' ignoring case. Only the current sort column shows the direction
 							' icon, and it passes true only when it is currently ascending.
-							If CStr(mvarOrderByFields) = CStr(ColI) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Then
+							If CStr(mvarOrderByFields) = CStr(ColI) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Or (GridColumns(ColI).SortExpression <> "" And UCase(mvarOrderByFields) = UCase(GridColumns(ColI).SortExpression)) Then
 								If mvarOrderByDesc Then
 									COrderByFunc = COrderByFunc & "false)"
 								Else
@@ -155,7 +175,7 @@ Namespace WebControls
 							Else
 								vCaption = "&nbsp;<img border=""0"" src=""" & mvarImageDir & "orderasc.gif"">"
 							End If
-							If (CStr(mvarOrderByFields) = CStr(ColI)) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Then
+							If (CStr(mvarOrderByFields) = CStr(ColI)) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Or (GridColumns(ColI).SortExpression <> "" And UCase(mvarOrderByFields) = UCase(GridColumns(ColI).SortExpression)) Then
 								vField = vField & "<nobr>" & GridDisplayFieldName(ColI) & vCaption & "</nobr></a>"
 							Else
 								vField = vField & "<nobr>" & GridDisplayFieldName(ColI) & "</nobr></a>"
@@ -254,6 +274,12 @@ Namespace WebControls
 						COrderByFunc = COrderByFunc & "false)"
 					End If
 					str_TRTags = str_TRTags & "onclick=""" & COrderByFunc & """"
+				ElseIf SelectRowClickEvent IsNot Nothing Then
+					If CStr(str_TRTags) <> "" Then
+						str_TRTags = str_TRTags & " "
+					End If
+					' A page that handles SelectRowClick gets rows that post the row's key values.
+					str_TRTags = str_TRTags & "onclick=""return __axprowclick(this, '" & mvarTag & "','" & EncodeScriptArg(GetRowPKValues(mCurrentDataView.Item(RowI).Row)) & "')"""
 				End If
 
 				If sTagIDs <> "" Then

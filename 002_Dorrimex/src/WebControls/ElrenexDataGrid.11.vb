@@ -89,6 +89,9 @@ Namespace WebControls
                     Else
                         strOnClick = strOnClick + "false)"
                     End If
+                    ' This Close button posts "FormView" too, as the named Close button above does, so the
+                    ' server can raise CloseClick.
+                    strOnClick = "__axpsetformElValue(this, '" & mvarTag & "', 'FormView', '1') && " & strOnClick
 
                     RenderOutput("&nbsp;<input class=""ElrenexDbInputBtn"" type=""submit"" " + _
                      "onclick=""return " & strOnClick & """" + _

@@ -1,4 +1,3 @@
-#If ElrenexDataGridEnt Then
 Imports System.Web.UI.WebControls
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
@@ -19,77 +18,6 @@ Namespace WebControls
 Partial Public Class ElrenexDataGrid
   Inherits System.Web.UI.WebControls.WebControl
 
-#Region " Private variables "
-  Dim axUtil As Dorrimex.Internal.AxUtil
-  Dim mSC As System.Web.HttpContext
-  Dim mstrError As System.Text.StringBuilder
-
-  'The following one-dimensional array is loaded from the GridFormatCell variable.
-  'The array size is always twice the number of GridFormatCell settings, since the string setting
-  'is translated into a key/value pair.
-  'ie. GridFormatCell="2=##Custom##cust_logo:.gif##fields##cust_name##/fields##, 6=##Format##A##/format##"
-  '```````translates to```````````
-  ')1   2=
-  ')2   ##Custom##cust_logo:.gif##fields##cust_name##/fields##
-  ')3   6=
-  ')4   ##Format##A##/format##
-  Private marrGridFreeCell As String()
-  Private mvarGridFreeFormatCellIdx As String
-  Private mvarGridFormatCellIdx As String
-
-  'The following one-dimensional array is loaded from the GridColAttributes variable.
-  'The array size is always twice the number of GridColAttributes settings, since the string setting
-  'is translated into a key/value pair.
-  'ie. GridColAttributes="5=align='center' width='10'"
-  '```````translates to```````````
-  ')1   5=
-  ')2   align='center' width='10'
-  Private marrGridColAttributes As String()
-  Private mvarGridColAttributesIdx As String
-
-  'The following one-dimensional array is loaded from the GridColHeadAttributes variable.
-  'The array size is always twice the number of GridColAttributes settings, since the string setting
-  'is translated into a key/value pair.
-  Private marrGridColHeadAttributes As String()
-  Private mvarGridColHeadAttributesIdx As String
-
-  ''' <summary>
-  ''' Will be EditPK=.. setting unless the EditPK setting is empty, then Column(0) in the PK dataset will be used.
-  ''' </summary>
-  Private mstrEditPrimaryKeys As String
-  ''' <summary>
-  ''' This is the constant, comma " ," and would be the same for all occurences of Pk values in a data row.
-  ''' </summary>
-  Private mstrEditPKValDelimiter As String
-  ''' <summary>
-  ''' This is comma character length, i.e. the constant comma " 1" + leading space = "2".
-  ''' </summary>
-  Private mstrEditPKValDelimiterLen As Integer
-  Private CurrRecord As Integer
-  Private mVarFormDisplay As String
-  Private mDisplayAsForm As Boolean 'if layout is a FORM
-  ''' <summary>
-  ''' 0 means no maximum.
-  ''' </summary>
-  Private mvarRecordsPerPage As Integer
-  Private mvarCountRecords As Boolean
-  Private mvarDisplayType As String
-  Private mvarOrderByFields As String
-  Private mvarOrderByDesc As Boolean
-  Private mvarTag As String
-  ''' <summary>
-  ''' ## is original delimiter. Due to difficult parsing when both column and freetext have ## in an arbitrary place, change delimiter to move out of harms way.
-  ''' </summary>
-  Private mstrDataFieldDelimiter As String
-  Private mbDisplayRecordsPerPageSelect As Boolean
-  Private mbFormAdd As Boolean
-  Private mbFormCopy As Boolean
-  Private mbDelete As Boolean
-  Private Const invalidNewAutonumberPK As String = "-99999999"
-  Private mNewAutonumberPK As String
-  Private mvarCurrPKValuesRequest As String
-
-#End Region
 
 #Region " Private Methods "
   'If this is a form, some nav button was presed or we have an insert or copy insert form
@@ -488,4 +416,3 @@ ErrorTrap:
 
 End Class
 End Namespace
-#End If

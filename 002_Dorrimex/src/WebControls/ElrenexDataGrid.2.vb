@@ -394,6 +394,90 @@ Partial Public Class ElrenexDataGrid
         End Set
     End Property
 
+    'Key names of the user interface strings in the .resx files and in UICustomStrings: one key for
+    'each entry of the language arrays, in the order of the arrays
+    Private Shared ReadOnly UILangStringKeys() As String = {"Next", "NextPlural", "Previous", "PreviousPlural", "Record", "Records", "List", "Of", "First", "Last", "RecordsPerPage", "Page"}
+    Private Shared ReadOnly UILangBtnStringKeys() As String = {"EditButton", "SaveButton", "CloseButton", "AddButton", "DeleteButton", "CopyButton"}
+    Private Shared ReadOnly UILangUpdStringKeys() As String = {"RecordAdded", "RecordSaved", "RecordDeleted", "RequiredFieldMissing"}
+
+    <CategoryAttribute("Other"), _
+    DescriptionAttribute("Culture name (e.g. es-ES) of the user interface strings, taken from the file ElrenexDataGrid.<culture>.resx in UIResxUrl. If blank, the current UI culture of the thread is used")> _
+    Public Property UICulture() As String
+        Get
+            Return mstrUICulture
+        End Get
+        Set(ByVal Value As String)
+            mstrUICulture = Value
+        End Set
+    End Property
+
+    <CategoryAttribute("Other"), _
+    DescriptionAttribute("Folder (e.g. ~/resources/) holding the ElrenexDataGrid.<culture>.resx files with the user interface strings. Default is ~/resources/")> _
+    Public Property UIResxUrl() As String
+        Get
+            Return mstrUIResxUrl
+        End Get
+        Set(ByVal Value As String)
+            mstrUIResxUrl = Value
+        End Set
+    End Property
+
+    <CategoryAttribute("Other"), _
+    BrowsableAttribute(False), _
+    DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
+    Public ReadOnly Property UICustomStrings() As System.Collections.Specialized.StringDictionary
+        Get
+            Return mUICustomStrings
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Replaces entries of the language arrays: first with the strings of the UICulture's .resx file
+    ''' (ElrenexDataGrid.es-ES.resx, else ElrenexDataGrid.es.resx, in UIResxUrl), then with
+    ''' UICustomStrings. Entries without a key in either keep the Language strings.
+    ''' </summary>
+    Private Sub ApplyUIStrings()
+        Dim strings As New System.Collections.Specialized.StringDictionary
+        Dim strCulture As String = mstrUICulture
+        Dim strFolder, strFile As String
+        Dim node As System.Xml.XmlElement
+        Dim key As String
+        Try
+            If strCulture = "" Then strCulture = System.Threading.Thread.CurrentThread.CurrentUICulture.Name
+            If strCulture <> "" And mstrUIResxUrl <> "" Then
+                strFolder = mSC.Server.MapPath(mstrUIResxUrl)
+                strFile = System.IO.Path.Combine(strFolder, "ElrenexDataGrid." & strCulture & ".resx")
+                If Not System.IO.File.Exists(strFile) And InStr(strCulture, "-") > 0 Then
+                    strFile = System.IO.Path.Combine(strFolder, "ElrenexDataGrid." & Split(strCulture, "-")(0) & ".resx")
+                End If
+                If System.IO.File.Exists(strFile) Then
+                    Dim doc As New System.Xml.XmlDocument
+                    doc.Load(strFile)
+                    For Each node In doc.DocumentElement.SelectNodes("data")
+                        If Not node.SelectSingleNode("value") Is Nothing Then
+                            strings(node.GetAttribute("name")) = node.SelectSingleNode("value").InnerText
+                        End If
+                    Next
+                End If
+            End If
+            For Each key In mUICustomStrings.Keys
+                strings(key) = mUICustomStrings(key)
+            Next
+            SetUIStrings(mvarLangStrings, UILangStringKeys, strings)
+            SetUIStrings(mvarLangBtnStrings, UILangBtnStringKeys, strings)
+            SetUIStrings(mvarLangUpdStrings, UILangUpdStringKeys, strings)
+        Catch ex As Exception
+            mstrError.Append(ex.Message & " in ApplyUIStrings<br>")
+        End Try
+    End Sub
+
+    Private Sub SetUIStrings(ByVal arrStrings() As String, ByVal arrKeys() As String, ByVal strings As System.Collections.Specialized.StringDictionary)
+        Dim i As Integer
+        For i = 0 To UBound(arrKeys)
+            If strings.ContainsKey(arrKeys(i)) Then arrStrings(i) = strings(arrKeys(i))
+        Next
+    End Sub
+
     <DescriptionAttribute("Will be set to a unique value automatically, but can be set manually. Must be unique, so set to " & Chr(34) & "1" & Chr(34) & "," & Chr(34) & "2" & Chr(34) & " etc for each ElrenexDataGrid instance."), _
     CategoryAttribute("Other")> _
     Public Property Tag() As String

@@ -418,6 +418,58 @@ Inherits WebControl
       End Set
    End Property
 
+   <Category("Data Edit"), _
+    Browsable(False), _
+    DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
+    Description("Set to True to show the posted values (what the user typed) in the edit form instead of the values read from the database, e.g. after a failed custom validation.")> _
+   Public Property ShowPostedValues() As Boolean
+      Get
+         Return mbShowPostedFieldValues
+      End Get
+      Set(ByVal Value As Boolean)
+         mbShowPostedFieldValues = Value
+      End Set
+   End Property
+
+   <Category("Data Edit"), _
+    Browsable(False), _
+    DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
+    Description("The message shown beside the form buttons after a record is saved or deleted. Html code is allowed")> _
+   Public Property UpdateMessage() As String
+      Get
+         Return mstrUpdateMessage
+      End Get
+      Set(ByVal Value As String)
+         mstrUpdateMessage = Value
+      End Set
+   End Property
+
+   <Category("Data Edit"), _
+    Browsable(False), _
+    DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
+    Description("An error message shown beside the form buttons (in the update error style), e.g. after a failed custom validation. Html code is allowed")> _
+   Public Property UpdateErrorMessage() As String
+      Get
+         Return mstrUpdateErrorMessage
+      End Get
+      Set(ByVal Value As String)
+         mstrUpdateErrorMessage = Value
+         ' Shown where the grid shows its own update messages, in the same error style.
+         mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & Value & "</span>&nbsp;"
+      End Set
+   End Property
+
+   <Category("Data Display"), _
+    Description("Text shown in a row above the grid or form. Html code is allowed")> _
+   Public Property HeaderText() As String
+      Get
+         Return mstrHeaderText
+      End Get
+      Set(ByVal Value As String)
+         mstrHeaderText = Value
+      End Set
+   End Property
+
    <Description("Set to * to enable data record copying function for all columns (except primary keys). If only some columns should be copied, supply a comma separated list of column names."), _
     Category("Data Edit")> _
    Public Property CopyFields() As String

@@ -99,6 +99,12 @@ Namespace WebControls
             End If
         End Sub
 
+        Private Sub RenderHeaderText()
+            If mstrHeaderText <> "" Then
+                RenderOutput("<tr><td class=""AXDBTableHeader"">" & mstrHeaderText & "</td></tr>" & vbCrLf)
+            End If
+        End Sub
+
         Private Sub RenderGridRecordsPerPageSelectTop()
             If mbDisplayRecordsPerPageSelect And LCase(mstrRecordsPerPageSelectPlacement) = "top" Then
                 RenderOutput("<tr><td width=""100%"" class=""AXDBTableHeader"">" & vbCrLf)
@@ -377,11 +383,14 @@ Namespace WebControls
             RenderOutput(vbCrLf & vbCrLf & "<!-- Datagrid rendering by ElrenexDataGrid. http://www.gridvendor.example/axpdatagrid -->" & vbCrLf & vbCrLf)
             If mDisplayAsForm Then
                 If IsFormEditRender() Then
+                    OnBeforeFormEditRender(System.EventArgs.Empty)
                     RenderFormEditContainer()
                 Else
+                    OnBeforeFormViewRender(System.EventArgs.Empty)
                     RenderFormViewContainer()
                 End If
             Else
+                OnBeforeGridRender(System.EventArgs.Empty)
                 RenderGridContainer(mIsEOF, mRecordSetSQL)
             End If
             If Not mvarAxConnection Is Nothing Then
@@ -402,8 +411,12 @@ Namespace WebControls
 
             RenderOutput("<table class=""ElrenexDataGrid"" border=""0"" cellspacing=""0"" cellpadding=""0""" & strWidth & ">" & vbCrLf)
 
+            RenderOutput("<input type=""hidden"" name=""" & Me.UniqueID & """ id=""" & Me.ClientID & """ value="""">" & vbCrLf)
+
             ' GRID DEBUG MSG IF ENABLED
             RenderDebugTop(debugString)
+
+            RenderHeaderText()
 
 
             ' DATAGRID RECORDS PER PAGE SELECTION IF ENABLED AND AT TOP
@@ -478,6 +491,8 @@ Namespace WebControls
 
             ' GRID DEBUG MSG IF ENABLED
             RenderDebugTop(mRecordSetSQL)
+
+            RenderHeaderText()
 
             ' 1) RECORDS PER PAGE SELECTION IF ENABLED AND AT TOP
             RenderFormRecordsPerPageSelectTop()

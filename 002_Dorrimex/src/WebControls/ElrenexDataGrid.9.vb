@@ -314,6 +314,8 @@ RenderFormViewError:
 
             RenderDebugTop(mRecordSetSQL)
 
+            RenderHeaderText()
+
             RenderFormRecordsPerPageSelectTop()
 
             'render navbar

@@ -129,6 +129,36 @@ Namespace WebControls
         <DescriptionAttribute("Raised when the Copy button is clicked (a data form containing data from current record is displayed)")> _
         Public Event CopyClick As EventHandler
 
+        <DescriptionAttribute("Raised when the First button of the navigation bar is clicked")> _
+        Public Event FirstClick As EventHandler
+        <DescriptionAttribute("Raised when the Last button of the navigation bar is clicked")> _
+        Public Event LastClick As EventHandler
+        <DescriptionAttribute("Raised when the Next button of the navigation bar is clicked")> _
+        Public Event NextClick As EventHandler
+        <DescriptionAttribute("Raised when the Previous button of the navigation bar is clicked")> _
+        Public Event PreviousClick As EventHandler
+        <DescriptionAttribute("Raised when the List button of the navigation bar is clicked (the form goes back to the grid)")> _
+        Public Event ListClick As EventHandler
+        <DescriptionAttribute("Raised when the Close button of the edit form is clicked")> _
+        Public Event CloseClick As EventHandler
+
+        ''' <summary>
+        ''' (optional to use)
+        ''' Raised when a data row of the grid is clicked. e is a RowClickEventArgs whose
+        ''' PrimaryKeyValues holds the row's EditPrimaryKeys values, joined by commas (without
+        ''' EditPrimaryKeys, the value of the first data column).
+        ''' Grid rows post back on a click only when this event has a handler.
+        ''' </summary>
+        <DescriptionAttribute("Raised when a grid row is clicked (e is a RowClickEventArgs with the row's primary key values)")> _
+        Public Event SelectRowClick As EventHandler
+
+        <DescriptionAttribute("Raised just before the grid is rendered")> _
+        Public Event BeforeGridRender As BeforeGridRenderEventHandler
+        <DescriptionAttribute("Raised just before the data form (view mode) is rendered")> _
+        Public Event BeforeFormViewRender As BeforeFormViewRenderEventHandler
+        <DescriptionAttribute("Raised just before the edit form is rendered")> _
+        Public Event BeforeFormEditRender As BeforeFormEditRenderEventHandler
+
 #End Region
 
         Public EditFields As New EditFieldsCollection
@@ -212,6 +242,8 @@ Namespace WebControls
         Private marrEditLookup() As String
         Private mvarStrRequiredFieldIndicator As String
         Private mstrUpdateMessage As String
+        Private mstrUpdateErrorMessage As String = ""
+        Private mstrHeaderText As String = ""
         Private mbShowPostedFieldValues As Boolean
 
         'Variables used for storing row currently displayed in grid
@@ -260,6 +292,11 @@ Namespace WebControls
         Private mvarLanguage As String
         Private mvarLangBtnStrings() As String
         Private mvarLangUpdStrings() As String
+
+        'Variables used to take the language strings from .resx files and custom strings
+        Private mstrUICulture As String = ""
+        Private mstrUIResxUrl As String = "~/resources/"
+        Private mUICustomStrings As New StringDictionary
 
         'Variables used to store formatting settings
         Private mvarCountRecords As Boolean
@@ -443,6 +480,66 @@ Namespace WebControls
 
         End Sub
 
+        Protected Overridable Sub OnFirstClick(ByVal e As EventArgs)
+
+            RaiseEvent FirstClick(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnLastClick(ByVal e As EventArgs)
+
+            RaiseEvent LastClick(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnNextClick(ByVal e As EventArgs)
+
+            RaiseEvent NextClick(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnPreviousClick(ByVal e As EventArgs)
+
+            RaiseEvent PreviousClick(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnListClick(ByVal e As EventArgs)
+
+            RaiseEvent ListClick(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnCloseClick(ByVal e As EventArgs)
+
+            RaiseEvent CloseClick(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnSelectRowClick(ByVal e As RowClickEventArgs)
+
+            RaiseEvent SelectRowClick(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnBeforeGridRender(ByVal e As EventArgs)
+
+            RaiseEvent BeforeGridRender(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnBeforeFormViewRender(ByVal e As EventArgs)
+
+            RaiseEvent BeforeFormViewRender(Me, e)
+
+        End Sub
+
+        Protected Overridable Sub OnBeforeFormEditRender(ByVal e As EventArgs)
+
+            RaiseEvent BeforeFormEditRender(Me, e)
+
+        End Sub
+
 #End Region
 
 #Region "Rendering"
@@ -622,6 +719,9 @@ Namespace WebControls
 
         Private Sub ElrenexDataGrid_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
+            ' The language strings of UICulture (.resx in UIResxUrl) and UICustomStrings.
+            ApplyUIStrings()
+
             ' The tag is set up before the grid, because RenderInitialize builds its request field
             ' names from mvarTag.
             InitializeTag()
@@ -782,6 +882,29 @@ Namespace WebControls
                         End If
                     End If
                 End If
+            End If
+
+            ' Navigation bar buttons: the image buttons post their name with .x appended; the List
+            ' link posts "LIST" and the edit form's Close button posts "FormView".
+            If mSC.Request("Dorrimex" & mvarTag & "NEXT.x") <> "" Then
+                OnNextClick(System.EventArgs.Empty)
+            ElseIf mSC.Request("Dorrimex" & mvarTag & "PREV.x") <> "" Then
+                OnPreviousClick(System.EventArgs.Empty)
+            ElseIf mSC.Request("Dorrimex" & mvarTag & "FIRST.x") <> "" Then
+                OnFirstClick(System.EventArgs.Empty)
+            ElseIf mSC.Request("Dorrimex" & mvarTag & "LAST.x") <> "" Then
+                OnLastClick(System.EventArgs.Empty)
+            ElseIf mSC.Request("Dorrimex" & mvarTag & "LIST") <> "" Then
+                OnListClick(System.EventArgs.Empty)
+            ElseIf mSC.Request("Dorrimex" & mvarTag & "FormView") <> "" Then
+                OnCloseClick(System.EventArgs.Empty)
+            End If
+
+            ' A clicked grid row posts its primary key values in "RowClick" (__axprowclick).
+            If mSC.Request("Dorrimex" & mvarTag & "RowClick") <> "" Then
+                Dim eRow As New RowClickEventArgs
+                eRow.PrimaryKeyValues = mSC.Request("Dorrimex" & mvarTag & "RowClick")
+                OnSelectRowClick(eRow)
             End If
 
         End Sub

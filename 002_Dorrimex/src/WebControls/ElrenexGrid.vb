@@ -273,6 +273,8 @@ ErrorHandler:
             Else
                 orderbystring = orderbystring & "false)"
             End If
+            ' The List link also posts "LIST", so the server can raise ListClick.
+            orderbystring = "__axpsetformElValue(this, '" & mvarTag & "', 'LIST', '1') && " & orderbystring
             ' onclick returns the script's result, and false keeps the browser from following
             ' href="#". The arguments are the grid tag, the sort fields, the first record of the
             ' current page and the descending flag.
@@ -448,6 +450,9 @@ ErrorHandler:
     Public Delegate Sub BeforeDeleteRecordEventHandler(ByVal sender As Object, ByVal e As UpdateRecordEventArgs)
     Public Delegate Sub BeforeInsertRecordEventHandler(ByVal sender As Object, ByVal e As UpdateRecordEventArgs)
     Public Delegate Sub BeforeUpdateRecordEventHandler(ByVal sender As Object, ByVal e As UpdateRecordEventArgs)
+    Public Delegate Sub BeforeGridRenderEventHandler(ByVal sender As Object, ByVal e As EventArgs)
+    Public Delegate Sub BeforeFormViewRenderEventHandler(ByVal sender As Object, ByVal e As EventArgs)
+    Public Delegate Sub BeforeFormEditRenderEventHandler(ByVal sender As Object, ByVal e As EventArgs)
 
 #End Region
 

@@ -465,6 +465,25 @@ Partial Public Class ElrenexDataGrid
             End If
         End Set
     End Property
+    <Description("PageSize. Number of data rows on each page (RecordsPerPage)"), _
+    Browsable(False), _
+    DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
+    Category("Paging")> Public ReadOnly Property PageSize() As Integer
+        Get
+            Return mvarRecordsPerPage
+        End Get
+    End Property
+    <Description("Zero-based index of the page shown. Page p shows the records from p*RecordsPerPage+1 on"), _
+    Browsable(False), _
+    DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
+    Category("Paging")> Public Property CurrentPageIndex() As Integer
+        Get
+            Return (CurrRecord - 1) \ mvarRecordsPerPage
+        End Get
+        Set(ByVal Value As Integer)
+            CurrRecord = Value * mvarRecordsPerPage + 1
+        End Set
+    End Property
     <Description("Display Drop-down for selecting records per page."), _
     Category("Paging")> Public Property DisplayRecordsPerPageSelect() As Boolean
         Get

@@ -113,7 +113,8 @@ Namespace WebControls.Design
 				sb.Append("</tr>")
 			Next
 
-			If LCase(displayNavBar) = "both" Or LCase(displayNavBar) = "bottom" Then
+			' Empty means bottom, as the grid renders it at run time.
+			If LCase(displayNavBar) = "both" Or LCase(displayNavBar) = "bottom" Or displayNavBar = "" Then
 				sb.Append("<tr><td bgcolor=#d4d0c8 colspan=" & ColumnsIncTArea & "><img border=0 src=" & imageDir & "firstpgd.gif><img border=0 src=" & imageDir & "prevpgd.gif><img border=0 src=" & imageDir & "nextpgd.gif><img border=0 src=" & imageDir & "lastpgd.gif></td></tr>")
 			End If
 
