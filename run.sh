@@ -27,6 +27,12 @@ if [ -n "$missing" ]; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $missing >/dev/null
 fi
 
+# SQL Server's table names ignore case, and the samples write them in any case ("products").
+cnf=/etc/mysql/mariadb.conf.d/60-northwind.cnf
+if [ ! -f "$cnf" ]; then
+  printf '[mysqld]\nlower_case_table_names=1\n' > "$cnf"
+  mariadb-admin ping >/dev/null 2>&1 && service mariadb stop >/dev/null 2>&1
+fi
 if ! mariadb-admin ping >/dev/null 2>&1; then
   service mariadb start >/dev/null 2>&1 || (mysqld_safe >/dev/null 2>&1 &)
   for i in $(seq 60); do mariadb-admin ping >/dev/null 2>&1 && break; sleep 1; done

@@ -1,22 +1,218 @@
-''' <summary>The 003 site's pages and the grid's own jobs on them, as a browser does them.</summary>
+''' <summary>The 003 site's pages and the grid's own jobs on them, posted as the grid's client script posts them.</summary>
 Public Class Site003Tests
     Private Const Root As String = Site.Site003
 
+    Private Shared Function Range(s As Site) As String
+        Return Regex.Match(s.Html, "Record \(\d+\.\.\d+\) of \d+").Value
+    End Function
+
+    Private Shared Function Column(s As Site, col As Integer) As List(Of String)
+        Return Regex.Matches(s.Html, "cell_\d+_" & col & """[^>]*>([^<]*)<").Select(Function(m) m.Groups(1).Value).ToList()
+    End Function
+
+    ''' <summary>Opens the product in the form view (the row's index link), then presses Edit.</summary>
+    Private Shared Function EditProduct(id As Integer) As Site
+        Dim s As New Site()
+        s.Get(Root & "Sample12.aspx")
+        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", "1", "Dorrimex1CurrRecord", "1")
+        s.Post("Dorrimex1FormEdit", "Edit", "Dorrimex1PK", CStr(id))
+        Return s
+    End Function
+
+    Private Shared Function NewProduct(name As String) As Integer
+        Dim s As New Site()
+        s.Get(Root & "Sample12.aspx")
+        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_SupplierID", "1", "Dorrimex1_Form_CategoryID", "2")
+        Return CInt(Site.Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name))
+    End Function
+
     <Fact>
-    Public Sub Sample1ShowsProductsAndTheUnlicensedLimit()
+    Public Sub Sample1ShowsProductsUpToTheUnlicensedLimit()
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")
         Assert.Equal(20, s.Count("<tr id=""elrenex1row_"))
-        Assert.Contains("Record (1..20) of 30", s.Html)
+        Assert.Equal("Record (1..20) of 30", Range(s))
         Assert.Contains("(unlicensed copy)", s.Html)
+        s.Post("Dorrimex1maxrecords", "50")
+        Assert.Equal(30, s.Count("<tr id=""elrenex1row_"))
     End Sub
 
     <Fact>
-    Public Sub NextPageShowsTheRestUpToThirty()
+    Public Sub NavigationBarPages()
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")
-        s.Post("Dorrimex1NEXT.x", "5", "Dorrimex1NEXT.y", "5")
-        Assert.Equal(10, s.Count("<tr id=""elrenex1row_"))
-        Assert.Contains("Record (21..30) of 30", s.Html)
+        s.Post("Dorrimex1maxrecords", "5")
+        Assert.Equal("Record (1..5) of 30", Range(s))
+        s.Post("Dorrimex1NEXT.x", "1", "Dorrimex1NEXT.y", "1")
+        Assert.Equal("Record (6..10) of 30", Range(s))
+        s.Post("Dorrimex1LAST.x", "1", "Dorrimex1LAST.y", "1")
+        Assert.Equal("Record (26..30) of 30", Range(s))
+        s.Post("Dorrimex1PREV.x", "1", "Dorrimex1PREV.y", "1")
+        Assert.Equal("Record (21..25) of 30", Range(s))
+        s.Post("Dorrimex1FIRST.x", "1", "Dorrimex1FIRST.y", "1")
+        Assert.Equal("Record (1..5) of 30", Range(s))
+    End Sub
+
+    <Fact>
+    Public Sub HeaderClickSortsAscendingThenDescending()
+        Dim s As New Site()
+        s.Get(Root & "Sample1.aspx")
+        s.Post("Dorrimex1OrderByFields", "6", "Dorrimex1OrderByDesc", "false", "Dorrimex1CurrRecord", "1")
+        Dim asc = Column(s, 6).Select(Function(v) CDec(v)).ToList()
+        Assert.Equal(asc.OrderBy(Function(v) v), asc)
+        Assert.Contains("orderasc.gif", s.Html)
+        Assert.Contains("__axporderby(this, '1','6',true)", s.Html)
+        s.Post("Dorrimex1OrderByFields", "6", "Dorrimex1OrderByDesc", "true", "Dorrimex1CurrRecord", "1")
+        Dim desc = Column(s, 6).Select(Function(v) CDec(v)).ToList()
+        Assert.Equal(desc.OrderByDescending(Function(v) v), desc)
+        Assert.True(desc(0) > asc(0))
+    End Sub
+
+    <Fact>
+    Public Sub IndexLinkOpensTheRecordInTheFormView()
+        Dim s As New Site()
+        s.Get(Root & "Sample1.aspx")
+        Dim name = Column(s, 2)(2)
+        Assert.Contains("__axpformopen(this, '1','','','3',false)", s.Html)
+        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", "", "Dorrimex1Bookmark", "3", "Dorrimex1CurrRecord", "3")
+        Assert.Contains("Record 3 of 30", s.Html)
+        Assert.Contains("<td class=""AXDBTableFormDataView"">" & name & "</td>", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub EditAndSaveUpdatesTheRow()
+        Dim id = NewProduct("Edit me " & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim s = EditProduct(id)
+        Dim name = "Edited " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name)
+        Assert.Contains("[Record saved ok]", s.Html)
+        Assert.Contains("value=""" & name & """", s.Html)
+        Assert.Equal(name, Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id))
+        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+    End Sub
+
+    <Fact>
+    Public Sub AddAndSaveShowsTheNewRecord()
+        Dim s As New Site()
+        s.Get(Root & "Sample12.aspx")
+        Assert.Contains("__axpformadd(this, '1','','1','0',false)", s.Html)
+        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+        Assert.Contains("name=""Dorrimex1_Form_ProductName"" value=""""", s.Html)
+        Dim name = "Added " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_UnitPrice", "2.5")
+        Assert.Contains("[New record saved ok]", s.Html)
+        Dim id = Site.Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name)
+        Assert.Contains("name=""Dorrimex1_Form_ProductID"" value=""" & CStr(id) & """", s.Html)
+        Assert.Contains("value=""" & name & """", s.Html)
+        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+    End Sub
+
+    <Fact>
+    Public Sub CopyInsertsACopyOfTheCurrentRecord()
+        Dim s As New Site()
+        s.Get(Root & "Sample12.aspx")
+        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", "2", "Dorrimex1Bookmark", "2", "Dorrimex1CurrRecord", "2")
+        s.Post("Dorrimex1FormCopy", "Copy")
+        Assert.Contains("name=""Dorrimex1_Form_ProductID"" value=""""", s.Html)
+        Dim supplier = Regex.Match(s.Html, "name=""Dorrimex1_Form_SupplierID"" value=""(\d+)""").Groups(1).Value
+        Assert.NotEqual("", supplier)
+        Dim name = "Copied " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name)
+        Assert.Contains("[New record saved ok]", s.Html)
+        Assert.Equal(CInt(supplier), CInt(Site.Scalar("SELECT SupplierID FROM Products WHERE ProductName = @p0", name)))
+        Site.Scalar("DELETE FROM Products WHERE ProductName = @p0", name)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteAsksAndRemovesTheRow()
+        Dim id = NewProduct("Delete me " & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim s = EditProduct(id)
+        Assert.Contains("confirm('Delete this product?')", s.Html)
+        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormDelete", "Delete")
+        Assert.Contains("[Record deleted]", s.Html)
+        Assert.Equal(0L, CLng(Site.Scalar("SELECT COUNT(*) FROM Products WHERE ProductID = @p0", id)))
+    End Sub
+
+    <Fact>
+    Public Sub EmptyRequiredFieldIsRefused()
+        Dim id = NewProduct("Required " & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim s = EditProduct(id)
+        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", "")
+        Assert.DoesNotContain("[Record saved ok]", s.Html)
+        Assert.Contains("required fields", s.Html)
+        Assert.StartsWith("Required ", CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id)))
+        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+    End Sub
+
+    <Fact>
+    Public Sub Sample11LooksUpReportsToAndFillsDefaults()
+        Dim s As New Site()
+        s.Get(Root & "Sample11.aspx")
+        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+        Dim boss = CStr(Site.Scalar("SELECT CONCAT(FirstName, ' ', LastName) FROM Employees WHERE EmployeeID = 1"))
+        Assert.Matches("<select id=""Dorrimex1_Form_ReportsTo"" name=""Dorrimex1_Form_ReportsTo"">", s.Html)
+        Assert.Contains("<option selected value=""1"">" & boss, s.Html)
+        Assert.Contains("Reports to", s.Html)
+        Assert.Contains("name=""Dorrimex1_Form_City"" value=""London""", s.Html)
+        Assert.Contains("rows=10", s.Html)
+        Assert.Contains("ElrenexDBRequiredFieldLabel"">LastName", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ExcelIconDownloadsTheGrid()
+        Dim s As New Site()
+        s.Get(Root & "Sample1.aspx")
+        s.Post("Dorrimex1ToExcel.x", "1", "Dorrimex1ToExcel.y", "1")
+        Assert.Equal("application/vnd.ms-excel", s.ContentType)
+        Assert.Equal(31, s.Count("<tr>"))
+        Assert.Contains("<th >ProductName</th>", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Sample13ShowsTheStoredProcedureResult()
+        Dim s As New Site()
+        s.Get(Root & "Sample13.aspx")
+        Dim total = CLng(Site.Scalar("SELECT COUNT(DISTINCT ProductID) FROM `Order Details` d JOIN Orders o ON o.OrderID = d.OrderID WHERE o.CustomerID = 'ERNSH'"))
+        Assert.Contains("of " & total, s.Html)
+        Assert.Contains(">Total<", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Sample14ShowsTheDataTable()
+        Dim s As New Site()
+        s.Get(Root & "Sample14.aspx")
+        Assert.Equal("Record (1..20) of 30", Range(s))
+        Assert.Contains(CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = 1")), s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Sample12ListsTheEventsInFiringOrder()
+        Dim s As New Site()
+        s.Get(Root & "Sample12.aspx")
+        Dim events = Regex.Matches(s.Html, "<option[^>]*value=""([^""]*)""").Select(Function(m) m.Groups(1).Value).ToList()
+        Assert.Equal({"ElrenexDataGrid1.Init", "Page_Init", "Page_Load", "ElrenexDataGrid1.Load", "Page_PreRender", "ElrenexDataGrid1.PreRender"}, events.Skip(events.Count - 6).Take(6))
+        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+        events = Regex.Matches(s.Html, "<option[^>]*value=""([^""]*)""").Select(Function(m) m.Groups(1).Value).ToList()
+        Assert.Equal({"Page_Load", "ElrenexDataGrid1.Load", "ElrenexDataGrid1.AddClick", "Page_PreRender", "ElrenexDataGrid1.PreRender"}, events.Skip(events.Count - 5))
+    End Sub
+
+    <Fact>
+    Public Sub Sample10LinksEachCustomerToItsEditPage()
+        Dim s As New Site()
+        s.Get(Root & "Sample10.aspx")
+        Assert.Contains("href=""Sample10_EditCustomer.aspx?CustomerId=ERNSH""", s.Html)
+        s.Get(Root & "Sample10_EditCustomer.aspx?CustomerId=ERNSH")
+        Dim name = CStr(Site.Scalar("SELECT CompanyName FROM Customers WHERE CustomerID = 'ERNSH'"))
+        Assert.Contains("name=""Dorrimex1_Form_CompanyName"" value=""" & name & """", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub CalendarPicksADate()
+        Dim s As New Site()
+        s.Get(Root & "Calendar.aspx?selected=2024-03-05&id=BirthDate&formname=Form1")
+        Assert.Contains("window.opener.SetDate(", s.Html)
+        s.Post("__EVENTTARGET", "Cal", "__EVENTARGUMENT", CStr((New Date(2024, 3, 15) - New Date(2000, 1, 1)).Days))
+        Assert.Matches("name=""datechosen""[^>]*value=""03/15/2024""", s.Html)
     End Sub
 End Class

@@ -15,5 +15,9 @@ function CloseWindow() { window.close(); }
 <asp:Button id="OKButton" runat="server" Text="OK" />
 <asp:Button id="CancelButton" runat="server" Text="Cancel" />
 </form>
+<script type="text/javascript">
+// The OK button reads document.Calendar.datechosen; a form is found on document by name only.
+if (!document.Calendar) document.Calendar = document.getElementById('Calendar');
+</script>
 </body>
 </html>

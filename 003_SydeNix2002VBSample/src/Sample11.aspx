@@ -6,7 +6,8 @@
 <form id="Form1" method="post" runat="server">
 <ax:ElrenexDataGrid id="ElrenexDataGrid1" runat="server" SQL="SELECT * FROM Employees"
   EditOptions="UPDATE ADD DELETE" EditPrimaryKeys="EmployeeID" EditNewPKStatement="autoincrement"
-  DeleteSQL="DELETE FROM Employees" />
+  DeleteSQL="DELETE FROM Employees"
+  EditConfirmDeleteString="Delete this employee?" />
 </form>
 </body>
 </html>

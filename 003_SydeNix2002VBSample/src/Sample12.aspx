@@ -6,7 +6,8 @@
 <form id="Form1" method="post" runat="server">
 <ax:ElrenexDataGrid id="ElrenexDataGrid1" runat="server" SQL="SELECT * FROM Products"
   EditOptions="UPDATE ADD DELETE" EditPrimaryKeys="ProductID" EditNewPKStatement="autoincrement"
-  DeleteSQL="DELETE FROM Products" CopyFields="*" />
+  DeleteSQL="DELETE FROM Products" CopyFields="*"
+  EditConfirmDeleteString="Delete this product?" />
 <p>Events:</p>
 <asp:ListBox id="ListBox1" runat="server" Rows="20" Width="400" />
 </form>

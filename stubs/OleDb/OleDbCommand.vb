@@ -171,9 +171,11 @@ Namespace System.Data.OleDb
             Dim session As OleDbConnection.Session = Begin(method, statements)
             Dim values As List(Of Object) = ParameterValues()
             Dim used As Integer = 0
+            ' With SchemaOnly nothing is run for its effect (SQL Server's FMTONLY runs nothing either).
+            Dim schemaOnly As Boolean = (behavior And CommandBehavior.SchemaOnly) <> 0
             For i As Integer = 0 To statements.Count - 2
                 Using cmd As MySqlCommand = MakeCommand(session, statements(i), values, used)
-                    cmd.ExecuteNonQuery()
+                    If Not schemaOnly Then cmd.ExecuteNonQuery()
                 End Using
             Next
             Dim last As MySqlCommand = MakeCommand(session, statements(statements.Count - 1), values, used)

@@ -91,9 +91,12 @@ Namespace System.Data.OleDb
                 End Select
             Next
             ' The samples' SQL has no user variables, but @ in it must not fail as a missing
-            ' parameter; zero dates read as DateTime.MinValue rather than throwing.
+            ' parameter; zero dates read as DateTime.MinValue rather than throwing. The session runs
+            ' with NO_BACKSLASH_ESCAPES (a backslash in a T-SQL literal is an ordinary character), so
+            ' MySqlConnector must escape parameter values the same way.
             target.AllowUserVariables = True
             target.ConvertZeroDateTime = True
+            target.NoBackslashEscapes = True
             Return target.ConnectionString
         End Function
 
@@ -135,6 +138,10 @@ Namespace System.Data.OleDb
             OnStateChange(New StateChangeEventArgs(ConnectionState.Closed, ConnectionState.Open))
         End Sub
 
+        ''' <summary>
+        ''' Opens one MariaDB session in sql_mode MSSQL ([names] in brackets, || joins strings), with
+        ''' NO_BACKSLASH_ESCAPES so that string literals read as they do in T-SQL.
+        ''' </summary>
         Private Function OpenSession() As Session
             Dim s As New Session()
             s.Connection = New MySqlConnection(_mysqlConnectionString)

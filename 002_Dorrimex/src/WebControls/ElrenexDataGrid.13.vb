@@ -70,7 +70,7 @@ Partial Public Class ElrenexDataGrid
   ''' because we will be getting a new row.
   ''' Requires variables mbFormAdd, mbFormCopy, mbDelete to be initialized to final values.
   Private Function StayOnCurrentRecord() As Boolean
-    Return (((Not mSC.Request("Dorrimex" & mvarTag & "NEXT.x") = "") Or _
+    Return (Not ((Not mSC.Request("Dorrimex" & mvarTag & "NEXT.x") = "") Or _
             (Not mSC.Request("Dorrimex" & mvarTag & "PREV.x") = "") Or _
             (Not mSC.Request("Dorrimex" & mvarTag & "FIRST.x") = "") Or _
             (Not mSC.Request("Dorrimex" & mvarTag & "LAST.x") = "")) And _

@@ -37,7 +37,7 @@ Namespace WebControls
             ' RECORDCOUNT
             If mvarRecordCount <= 0 Then
                 If Not (DataSource Is Nothing) And mDataSourceExternal Then
-                    mvarRecordCount = DirectCast(InnerDataSource(), ICollection).Count
+                    mvarRecordCount = Math.Min(DirectCast(InnerDataSource(), ICollection).Count, mvarRecordsMaxLimit)
                 ElseIf Not mbIsStoredProcedure And (mvarSQL <> String.Empty) Then
                     mvarRecordCount = axUtil.SQLCountRecords(mvarAxConnection.Connection, mvarAxConnection.DatabaseEngine, mvarSQL, mvarCountSQL, DisplayDebug)
                 ElseIf mbIsStoredProcedure AndAlso mvarRecordCount = -1 Then
@@ -226,6 +226,9 @@ Namespace WebControls
                     If DoPositionByPK() Or mNewAutonumberPK <> invalidNewAutonumberPK Then
                         GetFormSqlSchema(EngineSqlString)
                         mRecordSetSQL = GetSqlPK(EngineSqlString, False, Nothing, False)
+                        If mvarRecordCount > mvarRecordsMaxLimit Then
+                            mvarRecordCount = mvarRecordsMaxLimit
+                        End If
                         GetSelfPageNavRequests()
                         cmd = New OleDbCommand()
                         cmd.CommandType = CommandType.Text
