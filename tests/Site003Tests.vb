@@ -58,13 +58,13 @@ Public Class Site003Tests
     Public Sub HeaderClickSortsAscendingThenDescending()
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")
-        s.Post("Dorrimex1OrderByFields", "6", "Dorrimex1OrderByDesc", "false", "Dorrimex1CurrRecord", "1")
-        Dim asc = Column(s, 6).Select(Function(v) CDec(v)).ToList()
+        s.Post("Dorrimex1OrderByFields", "1", "Dorrimex1OrderByDesc", "false", "Dorrimex1CurrRecord", "1")
+        Dim asc = Column(s, 1).Select(Function(v) CDec(v)).ToList()
         Assert.Equal(asc.OrderBy(Function(v) v), asc)
         Assert.Contains("orderasc.gif", s.Html)
-        Assert.Contains("__axporderby(this, '1','6',true)", s.Html)
-        s.Post("Dorrimex1OrderByFields", "6", "Dorrimex1OrderByDesc", "true", "Dorrimex1CurrRecord", "1")
-        Dim desc = Column(s, 6).Select(Function(v) CDec(v)).ToList()
+        Assert.Contains("__axporderby(this, '1','1',true)", s.Html)
+        s.Post("Dorrimex1OrderByFields", "1", "Dorrimex1OrderByDesc", "true", "Dorrimex1CurrRecord", "1")
+        Dim desc = Column(s, 1).Select(Function(v) CDec(v)).ToList()
         Assert.Equal(desc.OrderByDescending(Function(v) v), desc)
         Assert.True(desc(0) > asc(0))
     End Sub
@@ -88,7 +88,7 @@ Public Class Site003Tests
         s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name)
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Contains("value=""" & name & """", s.Html)
-        Assert.Equal(name, Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id))
+        Assert.Equal(name, CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id)))
         Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
     End Sub
 
