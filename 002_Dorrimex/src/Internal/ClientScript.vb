@@ -144,6 +144,11 @@ Namespace Internal
                 "}", _
                 "if (window.addEventListener) window.addEventListener('load', function () { __axpeditors(true); }, false);", _
                 "else if (window.attachEvent) window.attachEvent('onload', function () { __axpeditors(true); });", _
+                "function __axprowclick(el, tag, pk) {", _
+                "  if (__axpinner(el)) return true;", _
+                "  __axpfield(__axpform(el), 'Dorrimex' + tag + 'RowClick', pk);", _
+                "  return __axpsubmit(el);", _
+                "}", _
                 "</script>"}
             Return String.Join(vbCrLf, lines) & vbCrLf
         End Function
