@@ -406,4 +406,11 @@ BEGIN
   GROUP BY P.ProductName
   ORDER BY P.ProductName;
 END //
+-- Sample21b (004) passes title_id, or -1 for every title.
+CREATE PROCEDURE GetTitles(IN title_id INT)
+BEGIN
+  SELECT * FROM titles T
+  WHERE title_id = -1 OR T.title_id = title_id
+  ORDER BY T.title_id;
+END //
 DELIMITER ;

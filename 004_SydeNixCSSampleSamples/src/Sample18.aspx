@@ -5,7 +5,8 @@
 <body>
 <form id="Form1" method="post" runat="server">
 <ax:ElrenexDataGrid id="ElrenexDataGrid1" runat="server"
-  SQL="SELECT ProductID, ProductName, SupplierID, CategoryID, UnitPrice, QuantityPerUnit FROM Products" />
+  SQL="SELECT ProductID, ProductName, SupplierID, CategoryID, UnitPrice, QuantityPerUnit FROM Products"
+  GridFreeFormatCell="6,#QuantityPerUnit#" />
 </form>
 </body>
 </html>

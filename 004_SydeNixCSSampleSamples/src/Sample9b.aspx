@@ -7,7 +7,7 @@
 <table><tr>
 <td valign="top"><ax:ElrenexDataGrid id="ElrenexDataGrid1" runat="server"
   SQL="SELECT CustomerID, CompanyName FROM Customers" EditPrimaryKeys="CustomerID"
-  GridFieldsShow="2" OrderByFields="2" GridDisplayIndex="false" RowRollOverEffect="true" /></td>
+  OrderByFields="2" GridDisplayIndex="false" RowRollOverEffect="true" /></td>
 <td valign="top"><ax:ElrenexDataGrid id="ElrenexDataGrid2" runat="server" UseDataBinding="true"
   GridFieldsHide="1" EditSQL="SELECT * FROM Orders" DeleteSQL="DELETE FROM Orders" EditOptions="ALL NOVIEW"
   EditNewPKStatement="autoincrement" DisplayExcelIcon="false" EditPrimaryKeys="OrderID"

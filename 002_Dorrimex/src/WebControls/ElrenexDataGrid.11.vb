@@ -310,9 +310,7 @@ errH:
 
                 bMultiLine = False
                 If Not oRE Is Nothing Then
-                    If mSC.Request.Browser.Browser = "IE" And mSC.Request.Browser.MajorVersion >= 4 Then
-                        bMultiLine = True
-                    End If
+                    bMultiLine = True
                 End If
                 If bMultiLine Then
 
@@ -495,9 +493,7 @@ errH:
                             bMultiLine = False
 
                             If Not oRE Is Nothing Then
-                                If mSC.Request.Browser.Browser = "IE" And mSC.Request.Browser.MajorVersion >= 4 Then
-                                    bMultiLine = True
-                                End If
+                                bMultiLine = True
                             End If
                             If bMultiLine Then
                                 If bReadOnly Then

@@ -255,6 +255,8 @@ Namespace WebControls
                         GetSelfPageNavRequests()
                         GetFormSqlSchema(EngineSqlString)
                         SortCurrentDataView()
+                        ' The page may have bound fewer rows than before (a delete of its own).
+                        If mvarRecordCount > 0 And CurrRecord > mvarRecordCount Then CurrRecord = mvarRecordCount
                         mRecordSetSQL = GetSqlPK(EngineSqlString, False, Nothing, True)
                         cmd = New OleDbCommand()
                         cmd.CommandType = CommandType.Text

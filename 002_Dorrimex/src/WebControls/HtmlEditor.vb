@@ -56,7 +56,7 @@ Namespace WebControls
 			 """ width=""" & _width & _
 			 """ id=""" & _clientSideId & _
 			 """ style=""" & _cssStyle & _
-			 """ type=""text/x-scriptlet""></object>"
+			 """ type=""text/html""></object>"
 		End Function
 
 	End Class
