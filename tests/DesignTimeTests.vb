@@ -1,5 +1,3 @@
-Imports System.Diagnostics
-Imports System.IO
 
 Public Class DesignTimeTests
     ''' <summary>

@@ -1,7 +1,3 @@
-Imports System.Net
-Imports System.Net.Http
-Imports MySqlConnector
-
 ''' <summary>
 ''' A browser's part of the sample sites: GET a page, then post the fields that its form renders,
 ''' as the grid's client script would.

@@ -1,7 +1,6 @@
 ' Build tool: copies the framework's reference System.Data.dll with its own System.Data.OleDb
 ' types moved to System.Data.OleDb.Framework, so that the compilers see only the OLE DB
 ' stand-in's System.Data.OleDb (stubs/OleDb). Nothing of it runs with the sites.
-Imports Mono.Cecil
 
 Module Program
     Sub Main(args As String())

@@ -1,12 +1,3 @@
-Imports System.ComponentModel
-Imports System.ComponentModel.Design
-Imports System.Drawing.Design
-Imports System.Windows.Forms
-Imports System.Windows.Forms.Design
-Imports Mono.Cecil
-Imports Mono.Cecil.Cil
-Imports Dorrimex.WebControls
-
 ''' <summary>Does a visual designer's part for the grid: its design-time HTML and its property editors.</summary>
 Module Program
     Sub Main(args As String())

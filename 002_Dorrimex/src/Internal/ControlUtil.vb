@@ -1,5 +1,3 @@
-Imports System.Collections
-Imports System.Web.UI
 
 Namespace Internal
 
@@ -8,9 +6,9 @@ Namespace Internal
     ''' </summary>
     Public Class ControlInfo
 
-        Public Control As Control
+        Public Control As System.Web.UI.Control
 
-        Public Sub New(ByVal ctl As Control)
+        Public Sub New(ByVal ctl As System.Web.UI.Control)
             Control = ctl
         End Sub
 
@@ -22,14 +20,14 @@ Namespace Internal
         ''' Every control of the given type under parent, depth first in page order.
         ''' Returns an empty array when there is none.
         ''' </summary>
-        Public Shared Function TraverseControls(ByVal parent As Control, ByVal controlType As Type) As ControlInfo()
+        Public Shared Function TraverseControls(ByVal parent As System.Web.UI.Control, ByVal controlType As Type) As ControlInfo()
             Dim found As New ArrayList
             If Not parent Is Nothing Then AddControls(parent, controlType, found)
             Return CType(found.ToArray(GetType(ControlInfo)), ControlInfo())
         End Function
 
-        Private Shared Sub AddControls(ByVal parent As Control, ByVal controlType As Type, ByVal found As ArrayList)
-            Dim ctl As Control
+        Private Shared Sub AddControls(ByVal parent As System.Web.UI.Control, ByVal controlType As Type, ByVal found As ArrayList)
+            Dim ctl As System.Web.UI.Control
             For Each ctl In parent.Controls
                 If controlType.IsInstanceOfType(ctl) Then found.Add(New ControlInfo(ctl))
                 If ctl.HasControls() Then AddControls(ctl, controlType, found)

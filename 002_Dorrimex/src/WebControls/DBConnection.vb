@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 
 Namespace WebControls
 

@@ -1,4 +1,3 @@
-Imports System.Collections
 
 
 Namespace WebControls

@@ -1,4 +1,3 @@
-Imports System
 Namespace WebControls
 Public Class RowClickEventArgs
     Inherits EventArgs

@@ -1,6 +1,3 @@
-Imports System.ComponentModel
-Imports System.Web.UI
-Imports System.Web.UI.WebControls
 
 Namespace WebGadgets
 
@@ -17,7 +14,7 @@ Namespace WebGadgets
     PersistChildren(False), _
     ToolboxData("<{0}:LinkSelector runat=server></{0}:LinkSelector>")> _
     Public Class LinkSelector
-        Inherits WebControl
+        Inherits System.Web.UI.WebControls.WebControl
         Implements IPostBackEventHandler
 
         Private mLinkItems As New LinkItemCollection
