@@ -161,6 +161,18 @@ Public Class Site004Part2Tests
     End Sub
 
     <Fact>
+    Public Sub Sample21bRefusesANumberThatIsNotOne()
+        Dim title = "T " & Unique()
+        Dim s As New Site()
+        s.Get(Root & "Sample21b.aspx")
+        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+        Save(s, "Dorrimex1_Form_title", title, "Dorrimex1_Form_pub_id", "0736", "Dorrimex1_Form_anumber", "abc")
+        Assert.Contains("Invalid Data", s.Html)
+        Assert.Contains("value=""abc""", s.Html)
+        Assert.Equal(0L, CLng(Site.Scalar("SELECT COUNT(*) FROM titles WHERE title = @p0", title)))
+    End Sub
+
+    <Fact>
     Public Sub Sample22ShowsImagesAndSortsAvailByDiscontinued()
         Dim s As New Site()
         s.Get(Root & "Sample22.aspx")

@@ -140,14 +140,15 @@ Namespace System.Data.OleDb
 
         ''' <summary>
         ''' Opens one MariaDB session in sql_mode MSSQL ([names] in brackets, || joins strings), with
-        ''' NO_BACKSLASH_ESCAPES so that string literals read as they do in T-SQL.
+        ''' NO_BACKSLASH_ESCAPES so that string literals read as they do in T-SQL, and strict, so
+        ''' that a value the column can't hold is refused as SQL Server refuses it.
         ''' </summary>
         Private Function OpenSession() As Session
             Dim s As New Session()
             s.Connection = New MySqlConnection(_mysqlConnectionString)
             s.Connection.Open()
             Try
-                Using cmd As New MySqlCommand("SET SESSION sql_mode='MSSQL,NO_BACKSLASH_ESCAPES'", s.Connection)
+                Using cmd As New MySqlCommand("SET SESSION sql_mode='MSSQL,NO_BACKSLASH_ESCAPES,STRICT_ALL_TABLES'", s.Connection)
                     cmd.ExecuteNonQuery()
                 End Using
             Catch
