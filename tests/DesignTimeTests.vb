@@ -35,10 +35,11 @@ Public Class DesignTimeTests
     End Sub
 
     Private Shared Function Run(file As String, arguments As String, capture As Boolean) As String
-        Using p = Process.Start(New ProcessStartInfo(file, arguments) With {.RedirectStandardOutput = capture})
+        Using p = Process.Start(New ProcessStartInfo(file, arguments) With {.RedirectStandardOutput = capture, .RedirectStandardError = capture})
+            Dim errors = If(capture, p.StandardError.ReadToEndAsync(), Nothing)
             Dim output = If(capture, p.StandardOutput.ReadToEnd(), "")
             p.WaitForExit()
-            Assert.True(p.ExitCode = 0, $"{file} {arguments} exited with {p.ExitCode}: {output}")
+            Assert.True(p.ExitCode = 0, $"{file} {arguments} exited with {p.ExitCode}: {output}{errors?.Result}")
             Return output
         End Using
     End Function
