@@ -12,8 +12,16 @@ state=$root/.run
 sites="8081:001_SydeNixVBSample 8082:003_SydeNix2002VBSample 8083:004_SydeNixCSSampleSamples"
 
 stop() {
-  [ -f "$state/nginx.pid" ] && kill "$(cat "$state/nginx.pid")" 2>/dev/null || true
-  for f in "$state"/mono-*.pid; do [ -f "$f" ] && kill "$(cat "$f")" 2>/dev/null; rm -f "$f"; done
+  pids=""
+  for f in "$state"/nginx.pid "$state"/mono-*.pid; do
+    [ -f "$f" ] && pids="$pids $(cat "$f")" && rm -f "$f"
+  done
+  [ -n "$pids" ] && kill $pids 2>/dev/null
+  # wait until they are gone, so that their ports are free for the next start
+  for i in $(seq 30); do
+    alive=""; for p in $pids; do kill -0 "$p" 2>/dev/null && alive=1; done
+    [ -z "$alive" ] && break; sleep 0.5
+  done
   return 0
 }
 if [ "${1:-}" = stop ]; then stop; exit 0; fi
@@ -74,5 +82,5 @@ done
 if [ "${1:-}" != start ]; then
   trap 'stop; exit 0' INT TERM
   echo "Ctrl-C stops the sites."
-  while true; do sleep 3600; done
+  while true; do sleep 3600 & wait $!; done
 fi

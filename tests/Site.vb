@@ -79,8 +79,68 @@ Public Class Site
         End Using
     End Function
 
-    ''' <summary>The text of the grid's data cells, row by row.</summary>
+    ''' <summary>How often the pattern matches the page.</summary>
     Public Function Count(pattern As String) As Integer
         Return Regex.Matches(Html, pattern, RegexOptions.IgnoreCase).Count
     End Function
+
+    ''' <summary>The navigation bar's "Record (a..b) of n".</summary>
+    Public Function Range() As String
+        Return Regex.Match(Html, "Record \(\d+\.\.\d+\) of \d+").Value
+    End Function
+
+    ''' <summary>The texts of one grid column (grid tag 1 unless given).</summary>
+    Public Function Column(col As Integer, Optional tag As Integer = 1) As List(Of String)
+        Return Regex.Matches(Html, "elrenex" & tag & "cell_\d+_" & col & """[^>]*>([^<]*)<").Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)).ToList()
+    End Function
+
+    ''' <summary>Sample12's trace: the ListBox1 entries, the last n of them if given.</summary>
+    Public Function Events(Optional last As Integer = 0) As List(Of String)
+        Dim list = Regex.Match(Html, "<select[^>]*name=""ListBox1"".*?</select>", RegexOptions.Singleline).Value
+        Dim entries = Regex.Matches(list, "<option[^>]*value=""([^""]*)""").Select(Function(m) m.Groups(1).Value).ToList()
+        Return If(last > 0, entries.TakeLast(last).ToList(), entries)
+    End Function
+
+    ''' <summary>GETs the page and presses the grid's Add.</summary>
+    Public Function OpenAddForm(url As String) As String
+        Me.Get(url)
+        Return Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+    End Function
+
+    ''' <summary>Presses the form's Save with the given fields changed.</summary>
+    Public Function Save(ParamArray fields As String()) As String
+        Return Post({"Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save"}.Concat(fields).ToArray())
+    End Function
+
+    ''' <summary>Opens the record in the form view (the index link), then presses Edit.</summary>
+    Public Shared Function EditRecord(url As String, id As Integer) As Site
+        Dim s As New Site()
+        s.Get(url)
+        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", "1", "Dorrimex1CurrRecord", "1")
+        s.Post("Dorrimex1FormEdit", "Edit", "Dorrimex1PK", CStr(id))
+        Return s
+    End Function
+
+    ''' <summary>Eight hex digits after the prefix, to tell our own rows apart.</summary>
+    Public Shared Function Unique(Optional prefix As String = "") As String
+        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    ''' <summary>A product of our own; a name starting with "0" sorts before the sample rows.</summary>
+    Public Shared Function NewProduct(name As String, Optional supplier As Integer = 1, Optional category As Integer = 2, Optional price As Decimal = 1D, Optional stock As Integer = 0) As Integer
+        Scalar("INSERT INTO Products (ProductName, SupplierID, CategoryID, QuantityPerUnit, UnitPrice, UnitsInStock) VALUES (@p0, @p1, @p2, '6', @p3, @p4)", name, supplier, category, price, stock)
+        Return ProductId(name)
+    End Function
+
+    Public Shared Function ProductId(name As String) As Integer
+        Return CInt(Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name))
+    End Function
+
+    Public Shared Function ProductName(id As Integer) As String
+        Return CStr(Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id))
+    End Function
+
+    Public Shared Sub DeleteProduct(id As Integer)
+        Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+    End Sub
 End Class

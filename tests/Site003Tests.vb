@@ -2,29 +2,12 @@
 Public Class Site003Tests
     Private Const Root As String = Site.Site003
 
-    Private Shared Function Range(s As Site) As String
-        Return Regex.Match(s.Html, "Record \(\d+\.\.\d+\) of \d+").Value
-    End Function
-
-    Private Shared Function Column(s As Site, col As Integer) As List(Of String)
-        Return Regex.Matches(s.Html, "cell_\d+_" & col & """[^>]*>([^<]*)<").Select(Function(m) m.Groups(1).Value).ToList()
-    End Function
-
-    ''' <summary>Opens the product in the form view (the row's index link), then presses Edit.</summary>
-    Private Shared Function EditProduct(id As Integer) As Site
+    ''' <summary>A product of our own, added through Sample12's form.</summary>
+    Private Shared Function AddProduct(name As String) As Integer
         Dim s As New Site()
-        s.Get(Root & "Sample12.aspx")
-        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", "1", "Dorrimex1CurrRecord", "1")
-        s.Post("Dorrimex1FormEdit", "Edit", "Dorrimex1PK", CStr(id))
-        Return s
-    End Function
-
-    Private Shared Function NewProduct(name As String) As Integer
-        Dim s As New Site()
-        s.Get(Root & "Sample12.aspx")
-        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_SupplierID", "1", "Dorrimex1_Form_CategoryID", "2")
-        Return CInt(Site.Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name))
+        s.OpenAddForm(Root & "Sample12.aspx")
+        s.Save("Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_SupplierID", "1", "Dorrimex1_Form_CategoryID", "2")
+        Return Site.ProductId(name)
     End Function
 
     <Fact>
@@ -32,7 +15,7 @@ Public Class Site003Tests
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")
         Assert.Equal(20, s.Count("<tr id=""elrenex1row_"))
-        Assert.Equal("Record (1..20) of 30", Range(s))
+        Assert.Equal("Record (1..20) of 30", s.Range())
         Assert.Contains("(unlicensed copy)", s.Html)
         s.Post("Dorrimex1maxrecords", "50")
         Assert.Equal(30, s.Count("<tr id=""elrenex1row_"))
@@ -43,15 +26,15 @@ Public Class Site003Tests
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")
         s.Post("Dorrimex1maxrecords", "5")
-        Assert.Equal("Record (1..5) of 30", Range(s))
+        Assert.Equal("Record (1..5) of 30", s.Range())
         s.Post("Dorrimex1NEXT.x", "1", "Dorrimex1NEXT.y", "1")
-        Assert.Equal("Record (6..10) of 30", Range(s))
+        Assert.Equal("Record (6..10) of 30", s.Range())
         s.Post("Dorrimex1LAST.x", "1", "Dorrimex1LAST.y", "1")
-        Assert.Equal("Record (26..30) of 30", Range(s))
+        Assert.Equal("Record (26..30) of 30", s.Range())
         s.Post("Dorrimex1PREV.x", "1", "Dorrimex1PREV.y", "1")
-        Assert.Equal("Record (21..25) of 30", Range(s))
+        Assert.Equal("Record (21..25) of 30", s.Range())
         s.Post("Dorrimex1FIRST.x", "1", "Dorrimex1FIRST.y", "1")
-        Assert.Equal("Record (1..5) of 30", Range(s))
+        Assert.Equal("Record (1..5) of 30", s.Range())
     End Sub
 
     <Fact>
@@ -59,12 +42,12 @@ Public Class Site003Tests
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")
         s.Post("Dorrimex1OrderByFields", "1", "Dorrimex1OrderByDesc", "false", "Dorrimex1CurrRecord", "1")
-        Dim asc = Column(s, 1).Select(Function(v) CDec(v)).ToList()
+        Dim asc = s.Column(1).Select(Function(v) CDec(v)).ToList()
         Assert.Equal(asc.OrderBy(Function(v) v), asc)
         Assert.Contains("orderasc.gif", s.Html)
         Assert.Contains("__axporderby(this, '1','1',true)", s.Html)
         s.Post("Dorrimex1OrderByFields", "1", "Dorrimex1OrderByDesc", "true", "Dorrimex1CurrRecord", "1")
-        Dim desc = Column(s, 1).Select(Function(v) CDec(v)).ToList()
+        Dim desc = s.Column(1).Select(Function(v) CDec(v)).ToList()
         Assert.Equal(desc.OrderByDescending(Function(v) v), desc)
         Assert.True(desc(0) > asc(0))
     End Sub
@@ -73,7 +56,7 @@ Public Class Site003Tests
     Public Sub IndexLinkOpensTheRecordInTheFormView()
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")
-        Dim name = Column(s, 2)(2)
+        Dim name = s.Column(2)(2)
         Assert.Contains("__axpformopen(this, '1','','','3',false)", s.Html)
         s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", "", "Dorrimex1Bookmark", "3", "Dorrimex1CurrRecord", "3")
         Assert.Contains("Record 3 of 30", s.Html)
@@ -82,14 +65,14 @@ Public Class Site003Tests
 
     <Fact>
     Public Sub EditAndSaveUpdatesTheRow()
-        Dim id = NewProduct("Edit me " & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Dim s = EditProduct(id)
-        Dim name = "Edited " & Guid.NewGuid().ToString("N").Substring(0, 8)
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name)
+        Dim id = AddProduct(Site.Unique("Edit me "))
+        Dim s = Site.EditRecord(Root & "Sample12.aspx", id)
+        Dim name = Site.Unique("Edited ")
+        s.Save("Dorrimex1_Form_ProductName", name)
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Contains("value=""" & name & """", s.Html)
-        Assert.Equal(name, CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id)))
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+        Assert.Equal(name, Site.ProductName(id))
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
@@ -99,13 +82,13 @@ Public Class Site003Tests
         Assert.Contains("__axpformadd(this, '1','','1','0',false)", s.Html)
         s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
         Assert.Contains("name=""Dorrimex1_Form_ProductName"" value=""""", s.Html)
-        Dim name = "Added " & Guid.NewGuid().ToString("N").Substring(0, 8)
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_UnitPrice", "2.5")
+        Dim name = Site.Unique("Added ")
+        s.Save("Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_UnitPrice", "2.5")
         Assert.Contains("[New record saved ok]", s.Html)
-        Dim id = Site.Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name)
+        Dim id = Site.ProductId(name)
         Assert.Contains("name=""Dorrimex1_Form_ProductID"" value=""" & CStr(id) & """", s.Html)
         Assert.Contains("value=""" & name & """", s.Html)
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
@@ -117,8 +100,8 @@ Public Class Site003Tests
         Assert.Contains("name=""Dorrimex1_Form_ProductID"" value=""""", s.Html)
         Dim supplier = Regex.Match(s.Html, "name=""Dorrimex1_Form_SupplierID"" value=""(\d+)""").Groups(1).Value
         Assert.NotEqual("", supplier)
-        Dim name = "Copied " & Guid.NewGuid().ToString("N").Substring(0, 8)
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name)
+        Dim name = Site.Unique("Copied ")
+        s.Save("Dorrimex1_Form_ProductName", name)
         Assert.Contains("[New record saved ok]", s.Html)
         Assert.Equal(CInt(supplier), CInt(Site.Scalar("SELECT SupplierID FROM Products WHERE ProductName = @p0", name)))
         Site.Scalar("DELETE FROM Products WHERE ProductName = @p0", name)
@@ -126,8 +109,8 @@ Public Class Site003Tests
 
     <Fact>
     Public Sub DeleteAsksAndRemovesTheRow()
-        Dim id = NewProduct("Delete me " & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Dim s = EditProduct(id)
+        Dim id = AddProduct(Site.Unique("Delete me "))
+        Dim s = Site.EditRecord(Root & "Sample12.aspx", id)
         Assert.Contains("confirm('Delete this product?')", s.Html)
         s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormDelete", "Delete")
         Assert.Contains("[Record deleted]", s.Html)
@@ -136,20 +119,19 @@ Public Class Site003Tests
 
     <Fact>
     Public Sub EmptyRequiredFieldIsRefused()
-        Dim id = NewProduct("Required " & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Dim s = EditProduct(id)
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", "")
+        Dim id = AddProduct(Site.Unique("Required "))
+        Dim s = Site.EditRecord(Root & "Sample12.aspx", id)
+        s.Save("Dorrimex1_Form_ProductName", "")
         Assert.DoesNotContain("[Record saved ok]", s.Html)
         Assert.Contains("required fields", s.Html)
-        Assert.StartsWith("Required ", CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id)))
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+        Assert.StartsWith("Required ", Site.ProductName(id))
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample11LooksUpReportsToAndFillsDefaults()
         Dim s As New Site()
-        s.Get(Root & "Sample11.aspx")
-        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+        s.OpenAddForm(Root & "Sample11.aspx")
         Dim boss = CStr(Site.Scalar("SELECT CONCAT(FirstName, ' ', LastName) FROM Employees WHERE EmployeeID = 1"))
         Assert.Matches("<select id=""Dorrimex1_Form_ReportsTo"" name=""Dorrimex1_Form_ReportsTo"">", s.Html)
         Assert.Contains("<option selected value=""1"">" & boss, s.Html)
@@ -182,19 +164,17 @@ Public Class Site003Tests
     Public Sub Sample14ShowsTheDataTable()
         Dim s As New Site()
         s.Get(Root & "Sample14.aspx")
-        Assert.Equal("Record (1..20) of 30", Range(s))
-        Assert.Contains(CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = 1")), s.Html)
+        Assert.Equal("Record (1..20) of 30", s.Range())
+        Assert.Contains(Site.ProductName(1), s.Html)
     End Sub
 
     <Fact>
     Public Sub Sample12ListsTheEventsInFiringOrder()
         Dim s As New Site()
         s.Get(Root & "Sample12.aspx")
-        Dim events = Regex.Matches(s.Html, "<option[^>]*value=""([^""]*)""").Select(Function(m) m.Groups(1).Value).ToList()
-        Assert.Equal({"ElrenexDataGrid1.Init", "Page_Init", "Page_Load", "ElrenexDataGrid1.Load", "Page_PreRender", "ElrenexDataGrid1.PreRender"}, events.Skip(events.Count - 6).Take(6))
+        Assert.Equal({"ElrenexDataGrid1.Init", "Page_Init", "Page_Load", "ElrenexDataGrid1.Load", "Page_PreRender", "ElrenexDataGrid1.PreRender"}, s.Events(6))
         s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
-        events = Regex.Matches(s.Html, "<option[^>]*value=""([^""]*)""").Select(Function(m) m.Groups(1).Value).ToList()
-        Assert.Equal({"Page_Load", "ElrenexDataGrid1.Load", "ElrenexDataGrid1.AddClick", "Page_PreRender", "ElrenexDataGrid1.PreRender"}, events.Skip(events.Count - 5))
+        Assert.Equal({"Page_Load", "ElrenexDataGrid1.Load", "ElrenexDataGrid1.AddClick", "Page_PreRender", "ElrenexDataGrid1.PreRender"}, s.Events(5))
     End Sub
 
     <Fact>

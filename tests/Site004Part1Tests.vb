@@ -2,27 +2,9 @@
 Public Class Site004Part1Tests
     Private Const Root As String = Site.Site004
 
-    Private Shared Function Unique() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    ''' <summary>A product of our own; a name starting with "0" sorts before the sample rows.</summary>
-    Private Shared Function NewProduct(name As String, Optional price As Decimal = 1D, Optional stock As Integer = 0) As Integer
-        Site.Scalar("INSERT INTO Products (ProductName, SupplierID, CategoryID, UnitPrice, UnitsInStock) VALUES (@p0, 1, 2, @p1, @p2)", name, price, stock)
-        Return CInt(Site.Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name))
-    End Function
-
-    Private Shared Function ProductName(id As Integer) As String
-        Return CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id))
-    End Function
-
-    Private Shared Sub DeleteProduct(id As Integer)
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
-    End Sub
-
     ''' <summary>A customer of our own with two orders.</summary>
     Private Shared Function NewCustomerWithOrders() As String
-        Dim id = "Z" & Unique().Substring(0, 4).ToUpperInvariant()
+        Dim id = "Z" & Site.Unique().Substring(0, 4).ToUpperInvariant()
         Site.Scalar("INSERT INTO Customers (CustomerID, CompanyName) VALUES (@p0, @p1)", id, "0 Test " & id)
         Site.Scalar("INSERT INTO Orders (CustomerID, EmployeeID, OrderDate) VALUES (@p0, 1, '2024-01-02'), (@p0, 1, '2024-01-03')", id)
         Return id
@@ -32,10 +14,6 @@ Public Class Site004Part1Tests
         Site.Scalar("DELETE FROM Orders WHERE CustomerID = @p0", id)
         Site.Scalar("DELETE FROM Customers WHERE CustomerID = @p0", id)
     End Sub
-
-    Private Shared Function Events(s As Site) As List(Of String)
-        Return Regex.Matches(s.Html, "<option[^>]*value=""([^""]*)""").Select(Function(m) m.Groups(1).Value).Where(Function(v) v.Contains("_") OrElse v.StartsWith("Page")).ToList()
-    End Function
 
     <Fact>
     Public Sub CalendarPicksADate()
@@ -58,56 +36,46 @@ Public Class Site004Part1Tests
 
     <Fact>
     Public Sub Sample2EditsAProduct()
-        Dim id = NewProduct("0 S2 " & Unique())
-        Dim s As New Site()
-        s.Get(Root & "Sample2.aspx")
-        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", "1", "Dorrimex1CurrRecord", "1")
-        s.Post("Dorrimex1FormEdit", "Edit", "Dorrimex1PK", CStr(id))
-        Dim name = "0 S2 edited " & Unique()
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name)
+        Dim id = Site.NewProduct(Site.Unique("0 S2 "))
+        Dim s = Site.EditRecord(Root & "Sample2.aspx", id)
+        Dim name = Site.Unique("0 S2 edited ")
+        s.Save("Dorrimex1_Form_ProductName", name)
         Assert.Contains("[Record saved ok]", s.Html)
-        Assert.Equal(name, ProductName(id))
-        DeleteProduct(id)
+        Assert.Equal(name, Site.ProductName(id))
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample3AddsAProduct()
         Dim s As New Site()
-        s.Get(Root & "Sample3.aspx")
-        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
-        Dim name = "0 S3 " & Unique()
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_SupplierID", "1", "Dorrimex1_Form_CategoryID", "2")
+        s.OpenAddForm(Root & "Sample3.aspx")
+        Dim name = Site.Unique("0 S3 ")
+        s.Save("Dorrimex1_Form_ProductName", name, "Dorrimex1_Form_SupplierID", "1", "Dorrimex1_Form_CategoryID", "2")
         Assert.Contains("[New record saved ok]", s.Html)
-        Dim id = CInt(Site.Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name))
+        Dim id = Site.ProductId(name)
         Assert.Contains("name=""Dorrimex1_Form_ProductID"" value=""" & id & """", s.Html)
-        DeleteProduct(id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample3bOffersSupplierAndCategoryByName()
-        Dim id = NewProduct("0 S3b " & Unique())
-        Dim s As New Site()
-        s.Get(Root & "Sample3b.aspx")
-        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", "1", "Dorrimex1CurrRecord", "1")
-        s.Post("Dorrimex1FormEdit", "Edit", "Dorrimex1PK", CStr(id))
+        Dim id = Site.NewProduct(Site.Unique("0 S3b "))
+        Dim s = Site.EditRecord(Root & "Sample3b.aspx", id)
         Dim supplier = CStr(Site.Scalar("SELECT CompanyName FROM Suppliers WHERE SupplierID = 1"))
         Dim category = CStr(Site.Scalar("SELECT CategoryName FROM Categories WHERE CategoryID = 2"))
         Assert.Matches("<select id=""Dorrimex1_Form_SupplierID""[^>]*>[^<]*(<option[^>]*>[^<]*)*<option selected value=""1"">" & Regex.Escape(supplier), s.Html)
         Assert.Matches("<select id=""Dorrimex1_Form_CategoryID""[^>]*>[^<]*(<option[^>]*>[^<]*)*<option selected value=""2"">" & Regex.Escape(category), s.Html)
-        DeleteProduct(id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample4RefusesAnEmptyProductName()
-        Dim id = NewProduct("0 S4 " & Unique())
-        Dim s As New Site()
-        s.Get(Root & "Sample4.aspx")
-        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", "1", "Dorrimex1CurrRecord", "1")
-        s.Post("Dorrimex1FormEdit", "Edit", "Dorrimex1PK", CStr(id))
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_ProductName", "")
+        Dim id = Site.NewProduct(Site.Unique("0 S4 "))
+        Dim s = Site.EditRecord(Root & "Sample4.aspx", id)
+        s.Save("Dorrimex1_Form_ProductName", "")
         Assert.Contains("required fields", s.Html)
-        Assert.StartsWith("0 S4 ", ProductName(id))
-        DeleteProduct(id)
+        Assert.StartsWith("0 S4 ", Site.ProductName(id))
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
@@ -129,7 +97,7 @@ Public Class Site004Part1Tests
 
     <Fact>
     Public Sub Sample6HighlightsLanguageNamesInTheNotes()
-        Dim marker = Unique()
+        Dim marker = Site.Unique()
         Site.Scalar("INSERT INTO Employees (LastName, FirstName, Country, Notes) VALUES ('Test', @p0, 'UK', @p1)", marker, "Note " & marker & ": speaks English, french and Klingon.")
         Dim s As New Site()
         s.Get(Root & "Sample6.aspx")
@@ -140,7 +108,7 @@ Public Class Site004Part1Tests
 
     <Fact>
     Public Sub Sample7FormatsPriceAsCurrencyAndStockAsABar()
-        Dim id = NewProduct("0 S7 " & Unique(), 1234.6D, 42)
+        Dim id = Site.NewProduct(Site.Unique("0 S7 "), price:=1234.6D, stock:=42)
         Dim s As New Site()
         s.Get(Root & "Sample7.aspx")
         s.Post("Dorrimex1OrderByFields", "2", "Dorrimex1OrderByDesc", "false", "Dorrimex1CurrRecord", "1")
@@ -148,39 +116,39 @@ Public Class Site004Part1Tests
         Assert.Matches(">\$1,235</td>", row)
         Assert.Matches("align=left[^>]*><img height=10 width=42 src='../gfx/chartel.gif'></td>", row)
         s.Get(Root & "gfx/chartel.gif")
-        DeleteProduct(id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample8ShowsThePickedProductAndRefreshesTheListAfterASave()
-        Dim id = NewProduct("0 S8 " & Unique())
+        Dim id = Site.NewProduct(Site.Unique("0 S8 "))
         Dim s As New Site()
         s.Get(Root & "Sample8.aspx")
-        Assert.Contains("onclick=""return(setLinkField('" & id & "'))"">" & ProductName(id) & "</a>", s.Html)
+        Assert.Contains("onclick=""return(setLinkField('" & id & "'))"">" & Site.ProductName(id) & "</a>", s.Html)
         s.Post("ProductId", CStr(id))
-        Assert.Contains("name=""Dorrimex2_Form_ProductName"" value=""" & ProductName(id) & """", s.Html)
-        Dim name = "0 S8 saved " & Unique()
+        Assert.Contains("name=""Dorrimex2_Form_ProductName"" value=""" & Site.ProductName(id) & """", s.Html)
+        Dim name = Site.Unique("0 S8 saved ")
         s.Post("Dorrimex2FormEdit", "", "Dorrimex2FormUpdate", "Save", "Dorrimex2_Form_ProductName", name)
         Assert.Contains("[Record saved ok]", s.Html)
-        Assert.Equal(name, ProductName(id))
+        Assert.Equal(name, Site.ProductName(id))
         Assert.Contains("onclick=""return(setLinkField('" & id & "'))"">" & name & "</a>", s.Html)
-        DeleteProduct(id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample8bRowClickShowsTheProductAndSavingRefreshesTheList()
-        Dim id = NewProduct("0 S8b " & Unique())
+        Dim id = Site.NewProduct(Site.Unique("0 S8b "))
         Dim s As New Site()
         s.Get(Root & "Sample8b.aspx")
         Assert.Contains("onclick=""return __axprowclick(this, '1','" & id & "')""", s.Html)
         s.Post("Dorrimex1RowClick", CStr(id))
-        Assert.Contains("name=""Dorrimex2_Form_ProductName"" value=""" & ProductName(id) & """", s.Html)
-        Dim name = "0 S8b saved " & Unique()
+        Assert.Contains("name=""Dorrimex2_Form_ProductName"" value=""" & Site.ProductName(id) & """", s.Html)
+        Dim name = Site.Unique("0 S8b saved ")
         s.Post("Dorrimex2FormEdit", "", "Dorrimex2FormUpdate", "Save", "Dorrimex2_Form_ProductName", name)
         Assert.Contains("[Record saved ok]", s.Html)
-        Assert.Equal(name, ProductName(id))
+        Assert.Equal(name, Site.ProductName(id))
         Assert.Matches("elrenex1cell_\d+_2""[^>]*>" & name & "</td>", s.Html)
-        DeleteProduct(id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
@@ -215,7 +183,7 @@ Public Class Site004Part1Tests
         Assert.Contains("href=""Sample10_EditCustomer.aspx?CustomerId=" & id & """", s.Html)
         s.Get(Root & "Sample10_EditCustomer.aspx?CustomerId=" & id)
         Assert.Contains("name=""Dorrimex1_Form_CompanyName"" value=""0 Test " & id & """", s.Html)
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_CompanyName", "0 Saved " & id)
+        s.Save("Dorrimex1_Form_CompanyName", "0 Saved " & id)
         Assert.Equal("0 Saved " & id, CStr(Site.Scalar("SELECT CompanyName FROM Customers WHERE CustomerID = @p0", id)))
         DeleteCustomer(id)
     End Sub
@@ -223,11 +191,10 @@ Public Class Site004Part1Tests
     <Fact>
     Public Sub Sample11AddsAnEmployeeWithTheDefaults()
         Dim s As New Site()
-        s.Get(Root & "Sample11.aspx")
-        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
+        s.OpenAddForm(Root & "Sample11.aspx")
         Assert.Contains("<option selected value=""1"">", s.Html)
-        Dim first = Unique()
-        s.Post("Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save", "Dorrimex1_Form_FirstName", first, "Dorrimex1_Form_LastName", "Test")
+        Dim first = Site.Unique()
+        s.Save("Dorrimex1_Form_FirstName", first, "Dorrimex1_Form_LastName", "Test")
         Assert.Contains("[New record saved ok]", s.Html)
         Assert.Equal("London|1|" & Date.Today.ToString("yyyy-MM-dd"), CStr(Site.Scalar("SELECT CONCAT(City, '|', ReportsTo, '|', DATE(HireDate)) FROM Employees WHERE FirstName = @p0", first)))
         Site.Scalar("DELETE FROM Employees WHERE FirstName = @p0", first)
@@ -237,9 +204,9 @@ Public Class Site004Part1Tests
     Public Sub Sample12ListsTheEventsIncludingNavigationAndRender()
         Dim s As New Site()
         s.Get(Root & "Sample12.aspx")
-        Assert.Equal({"Page OnInit", "Page_Load", "ElrenexDataGrid1_Load", "Page_PreRender", "ElrenexDataGrid1_PreRender", "ElrenexDataGrid1_BeforeGridRender"}, Events(s))
+        Assert.Equal({"Page OnInit", "Page_Load", "ElrenexDataGrid1_Load", "Page_PreRender", "ElrenexDataGrid1_PreRender", "ElrenexDataGrid1_BeforeGridRender"}, s.Events())
         s.Post("Dorrimex1NEXT.x", "1", "Dorrimex1NEXT.y", "1")
-        Assert.Equal({"Page_Load", "ElrenexDataGrid1_Load", "ElrenexDataGrid1_NextClick", "Page_PreRender", "ElrenexDataGrid1_PreRender", "ElrenexDataGrid1_BeforeGridRender"}, Events(s).Skip(5))
+        Assert.Equal({"Page_Load", "ElrenexDataGrid1_Load", "ElrenexDataGrid1_NextClick", "Page_PreRender", "ElrenexDataGrid1_PreRender", "ElrenexDataGrid1_BeforeGridRender"}, s.Events().Skip(5))
     End Sub
 
     <Fact>
@@ -256,6 +223,6 @@ Public Class Site004Part1Tests
         Dim s As New Site()
         s.Get(Root & "Sample14.aspx")
         Assert.Contains("Record (1..20) of 30", s.Html)
-        Assert.Contains(ProductName(1), s.Html)
+        Assert.Contains(Site.ProductName(1), s.Html)
     End Sub
 End Class

@@ -2,26 +2,8 @@
 Public Class Site004Part2Tests
     Private Const Root As String = Site.Site004
 
-    Private Shared Function Unique() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    Private Shared Function Range(s As Site) As String
-        Return Regex.Match(s.Html, "Record \(\d+\.\.\d+\) of \d+").Value
-    End Function
-
-    ''' <summary>The texts of one grid column (grid tag 1 unless given).</summary>
-    Private Shared Function Column(s As Site, col As Integer, Optional tag As Integer = 1) As List(Of String)
-        Return Regex.Matches(s.Html, "elrenex" & tag & "cell_\d+_" & col & """[^>]*>([^<]*)<").Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)).ToList()
-    End Function
-
     Private Shared Function Label(s As Site, id As String) As String
         Return Regex.Match(s.Html, "<span id=""" & id & """[^>]*>(.*?)</span>").Groups(1).Value
-    End Function
-
-    Private Shared Function NewProduct(name As String, Optional supplier As Integer = 1, Optional category As Integer = 2) As Integer
-        Site.Scalar("INSERT INTO Products (ProductName, SupplierID, CategoryID, QuantityPerUnit) VALUES (@p0, @p1, @p2, '6')", name, supplier, category)
-        Return CInt(Site.Scalar("SELECT ProductID FROM Products WHERE ProductName = @p0", name))
     End Function
 
     Private Shared Function NewEmployee(lastName As String) As Integer
@@ -33,33 +15,20 @@ Public Class Site004Part2Tests
         Return CStr(Site.Scalar("SELECT " & column & " FROM Employees WHERE EmployeeID = @p0", id))
     End Function
 
-    ''' <summary>Opens the record in the form view (the index link), then presses Edit.</summary>
-    Private Shared Function EditRecord(page As String, id As Integer) As Site
-        Dim s As New Site()
-        s.Get(Root & page)
-        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", "1", "Dorrimex1CurrRecord", "1")
-        s.Post("Dorrimex1FormEdit", "Edit", "Dorrimex1PK", CStr(id))
-        Return s
-    End Function
-
-    Private Shared Function Save(s As Site, ParamArray fields As String()) As String
-        Return s.Post({"Dorrimex1FormEdit", "", "Dorrimex1FormUpdate", "Save"}.Concat(fields).ToArray())
-    End Function
-
     <Theory>
     <InlineData("Sample15.aspx")>
     <InlineData("Sample16.aspx")>
     Public Sub FilterFormNarrowsTheProducts(page As String)
-        Dim prefix = "0F" & Unique()
-        Dim a = NewProduct(prefix & " a", 1), b = NewProduct(prefix & " b", 2)
+        Dim prefix = Site.Unique("0F")
+        Dim a = Site.NewProduct(prefix & " a", 1), b = Site.NewProduct(prefix & " b", 2)
         Dim s As New Site()
         s.Get(Root & page)
         Assert.Contains("Record (1..20) of 30", s.Html)
         s.Post("ProductName", prefix, "Search", "Search")
-        Assert.Equal("Record (1..2) of 2", Range(s))
-        Assert.Equal({prefix & " a", prefix & " b"}, Column(s, 2).OrderBy(Function(n) n))
+        Assert.Equal("Record (1..2) of 2", s.Range())
+        Assert.Equal({prefix & " a", prefix & " b"}, s.Column(2).OrderBy(Function(n) n))
         s.Post("ProductName", prefix, "SupplierID", "2", "Search", "Search")
-        Assert.Equal({prefix & " b"}, Column(s, 2))
+        Assert.Equal({prefix & " b"}, s.Column(2))
         Site.Scalar("DELETE FROM Products WHERE ProductID IN (@p0, @p1)", a, b)
     End Sub
 
@@ -70,11 +39,11 @@ Public Class Site004Part2Tests
         s.Post("Dorrimex1NEXT.x", "1", "Dorrimex1NEXT.y", "1")
         Assert.Contains("Record 2 of ", s.Html)
         Dim category = Regex.Match(s.Html, "<td class=""AXDBTableFormDataView"">(\d+)</td>").Groups(1).Value
-        Assert.NotEmpty(Column(s, 4, 2))
-        Assert.All(Column(s, 4, 2), Sub(c) Assert.Equal(category, c))
+        Assert.NotEmpty(s.Column(4, 2))
+        Assert.All(s.Column(4, 2), Sub(c) Assert.Equal(category, c))
         s.Post("Dorrimex2FormAddG", "1", "Dorrimex2FormDisplay", "FORMONEREC", "Dorrimex2CurrRecord", "1")
         Assert.Contains("name=""Dorrimex2_Form_CategoryID"" value=""" & category & """", s.Html)
-        Dim name = "0 S17 " & Unique()
+        Dim name = Site.Unique("0 S17 ")
         s.Post("Dorrimex2FormEdit", "", "Dorrimex2FormUpdate", "Save", "Dorrimex2_Form_ProductName", name, "Dorrimex2_Form_SupplierID", "1")
         Assert.Contains("[New record saved ok]", s.Html)
         Assert.Equal(CInt(category), CInt(Site.Scalar("SELECT CategoryID FROM Products WHERE ProductName = @p0", name)))
@@ -96,13 +65,13 @@ Public Class Site004Part2Tests
 
     <Fact>
     Public Sub Sample19RefusesACountryOtherThanUsaOrUk()
-        Dim id = NewEmployee("T" & Unique())
-        Dim s = EditRecord("Sample19.aspx", id)
-        Save(s, "Dorrimex1_Form_Country", "France")
+        Dim id = NewEmployee(Site.Unique("T"))
+        Dim s = Site.EditRecord(Root & "Sample19.aspx", id)
+        s.Save("Dorrimex1_Form_Country", "France")
         Assert.Contains("Only USA and UK allowed in Country Field!", Label(s, "ErrorMessageLabel"))
         Assert.Matches("name=""Dorrimex1_Form_Country"" value=""France""[^>]*><font color='red'><strong>&nbsp;Only USA and UK", s.Html)
         Assert.Equal("UK", Employee(id, "Country"))
-        Save(s, "Dorrimex1_Form_Country", "USA")
+        s.Save("Dorrimex1_Form_Country", "USA")
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Equal("USA", Employee(id, "Country"))
         Site.Scalar("DELETE FROM Employees WHERE EmployeeID = @p0", id)
@@ -110,11 +79,11 @@ Public Class Site004Part2Tests
 
     <Fact>
     Public Sub Sample20EditsTheNotesInTheRichTextEditor()
-        Dim id = NewEmployee("T" & Unique())
-        Dim s = EditRecord("Sample20.aspx", id)
+        Dim id = NewEmployee(Site.Unique("T"))
+        Dim s = Site.EditRecord(Root & "Sample20.aspx", id)
         Assert.Contains("<object data=""../htmledit/editor.html"" height=""300"" width=""600"" id=""elrenexEditor1_Dorrimex1_Form_Notes""", s.Html)
         Assert.Contains("<textarea wrap style=""display:none""  id=""Dorrimex1_Form_Notes"" name=""Dorrimex1_Form_Notes"">Plain notes</textarea>", s.Html)
-        Save(s, "Dorrimex1_Form_Notes", "Speaks <b>Welsh</b>")
+        s.Save("Dorrimex1_Form_Notes", "Speaks <b>Welsh</b>")
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Equal("Speaks <b>Welsh</b>", Employee(id, "Notes"))
         Site.Scalar("DELETE FROM Employees WHERE EmployeeID = @p0", id)
@@ -124,13 +93,13 @@ Public Class Site004Part2Tests
 
     <Fact>
     Public Sub Sample21EditsTheBoundEmployeesThroughEditSql()
-        Dim id = NewEmployee("T" & Unique())
+        Dim id = NewEmployee(Site.Unique("T"))
         Dim s As New Site()
         s.Get(Root & "Sample21.aspx")
         Assert.Contains("<nobr>TitleOfCourtesy</nobr>", s.Html)
         Assert.DoesNotContain("<nobr>Notes</nobr>", s.Html)
-        s = EditRecord("Sample21.aspx", id)
-        Save(s, "Dorrimex1_Form_Title", "Head clerk")
+        s = Site.EditRecord(Root & "Sample21.aspx", id)
+        s.Save("Dorrimex1_Form_Title", "Head clerk")
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Equal("Head clerk", Employee(id, "Title"))
         Site.Scalar("DELETE FROM Employees WHERE EmployeeID = @p0", id)
@@ -138,11 +107,10 @@ Public Class Site004Part2Tests
 
     <Fact>
     Public Sub Sample21bInsertsUpdatesAndDeletesTitlesItself()
-        Dim title = "T " & Unique()
+        Dim title = Site.Unique("T ")
         Dim s As New Site()
-        s.Get(Root & "Sample21b.aspx")
-        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
-        Save(s, "Dorrimex1_Form_title", title, "Dorrimex1_Form_pub_id", "0736", "Dorrimex1_Form_anumber", "4")
+        s.OpenAddForm(Root & "Sample21b.aspx")
+        s.Save("Dorrimex1_Form_title", title, "Dorrimex1_Form_pub_id", "0736", "Dorrimex1_Form_anumber", "4")
         Assert.Contains("Data was saved to database", s.Html)
         Dim id = CInt(Site.Scalar("SELECT title_id FROM titles WHERE title = @p0", title))
         Assert.Contains("name=""Dorrimex1_Form_title"" value=""" & title & """", s.Html)
@@ -151,7 +119,7 @@ Public Class Site004Part2Tests
         s.Get(Root & "Sample21b.aspx")
         Assert.Contains("__axpformopen(this, '1','','" & id & "','" & pos & "',false)", s.Html)
         s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", CStr(id), "Dorrimex1Bookmark", pos, "Dorrimex1CurrRecord", pos)
-        Save(s, "Dorrimex1_Form_title", title & " 2", "Dorrimex1_Form_anumber", "5")
+        s.Save("Dorrimex1_Form_title", title & " 2", "Dorrimex1_Form_anumber", "5")
         Assert.Contains("Data was saved to database", s.Html)
         Assert.Equal(5, CInt(Site.Scalar("SELECT anumber FROM titles WHERE title = @p0", title & " 2")))
 
@@ -162,11 +130,10 @@ Public Class Site004Part2Tests
 
     <Fact>
     Public Sub Sample21bRefusesANumberThatIsNotOne()
-        Dim title = "T " & Unique()
+        Dim title = Site.Unique("T ")
         Dim s As New Site()
-        s.Get(Root & "Sample21b.aspx")
-        s.Post("Dorrimex1FormAddG", "1", "Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1CurrRecord", "1")
-        Save(s, "Dorrimex1_Form_title", title, "Dorrimex1_Form_pub_id", "0736", "Dorrimex1_Form_anumber", "abc")
+        s.OpenAddForm(Root & "Sample21b.aspx")
+        s.Save("Dorrimex1_Form_title", title, "Dorrimex1_Form_pub_id", "0736", "Dorrimex1_Form_anumber", "abc")
         Assert.Contains("Invalid Data", s.Html)
         Assert.Contains("value=""abc""", s.Html)
         Assert.Equal(0L, CLng(Site.Scalar("SELECT COUNT(*) FROM titles WHERE title = @p0", title)))
@@ -216,16 +183,16 @@ Public Class Site004Part2Tests
 
     <Fact>
     Public Sub Sample25RefusesATextQuantityAndFixesSupplierAndCategory()
-        Dim id = NewProduct("0 S25 " & Unique(), 5, 3)
-        Dim s = EditRecord("Sample25.aspx", id)
-        Save(s, "Dorrimex1_Form_QuantityPerUnit", "a dozen")
+        Dim id = Site.NewProduct(Site.Unique("0 S25 "), 5, 3)
+        Dim s = Site.EditRecord(Root & "Sample25.aspx", id)
+        s.Save("Dorrimex1_Form_QuantityPerUnit", "a dozen")
         Assert.Matches("name=""Dorrimex1_Form_QuantityPerUnit"" value=""a dozen""[^>]*>&nbsp;<span style=""font-weight:bold; color:red;"">Must be a number</span>", s.Html)
         Assert.DoesNotContain("[Record saved ok]", s.Html)
         Assert.Equal("6", CStr(Site.Scalar("SELECT QuantityPerUnit FROM Products WHERE ProductID = @p0", id)))
-        Save(s, "Dorrimex1_Form_QuantityPerUnit", "12")
+        s.Save("Dorrimex1_Form_QuantityPerUnit", "12")
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Equal("12|1|2", CStr(Site.Scalar("SELECT CONCAT_WS('|', QuantityPerUnit, SupplierID, CategoryID) FROM Products WHERE ProductID = @p0", id)))
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
@@ -236,7 +203,7 @@ Public Class Site004Part2Tests
         s.Post("ElrenexDataGrid1Chk_" & first, "on", "ButtonStore", "Store")
         Assert.Equal(first & "<br>", Label(s, "Label1"))
         s.Post("Dorrimex1NEXT.x", "1", "Dorrimex1NEXT.y", "1")
-        Assert.Equal("Record (21..30) of 30", Range(s))
+        Assert.Equal("Record (21..30) of 30", s.Range())
         Dim second = Regex.Match(s.Html, "name='ElrenexDataGrid1Chk_(\d+)'").Groups(1).Value
         s.Post("ElrenexDataGrid1Chk_" & second, "on", "ButtonStore", "Store")
         Assert.Equal(first & "<br>" & second & "<br>", Label(s, "Label1"))
@@ -256,7 +223,7 @@ Public Class Site004Part2Tests
         s.Post("ElrenexDataGrid1RowId", "row_" & id, "ElrenexDataGrid1DataVal", id)
         Assert.Equal(id, Label(s, "Label1"))
         Assert.Equal(id, Label(s, "Label2"))
-        Assert.Equal(CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", CInt(id))), WebUtility.HtmlDecode(Label(s, "Label3")))
+        Assert.Equal(Site.ProductName(CInt(id)), WebUtility.HtmlDecode(Label(s, "Label3")))
     End Sub
 
     <Fact>
@@ -267,51 +234,51 @@ Public Class Site004Part2Tests
         Assert.NotEqual("", id)
         s.Post("Dorrimex1RowClick", id)
         Assert.Equal(id, Label(s, "Label1"))
-        Assert.Equal(CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", CInt(id))), WebUtility.HtmlDecode(Label(s, "Label2")))
+        Assert.Equal(Site.ProductName(CInt(id)), WebUtility.HtmlDecode(Label(s, "Label2")))
     End Sub
 
     <Fact>
     Public Sub Sample28EditsAProduct()
-        Dim id = NewProduct("0 S28 " & Unique())
-        Dim s = EditRecord("Sample28.aspx", id)
-        Dim name = "0 S28 edited " & Unique()
-        Save(s, "Dorrimex1_Form_ProductName", name)
+        Dim id = Site.NewProduct(Site.Unique("0 S28 "))
+        Dim s = Site.EditRecord(Root & "Sample28.aspx", id)
+        Dim name = Site.Unique("0 S28 edited ")
+        s.Save("Dorrimex1_Form_ProductName", name)
         Assert.Contains("[Record saved ok]", s.Html)
-        Assert.Equal(name, CStr(Site.Scalar("SELECT ProductName FROM Products WHERE ProductID = @p0", id)))
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+        Assert.Equal(name, Site.ProductName(id))
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample29FiltersByLetterAndCategory()
-        Dim name = "Xq" & Unique()
-        Dim id = NewProduct(name, 1, 2)
+        Dim name = Site.Unique("Xq")
+        Dim id = Site.NewProduct(name, 1, 2)
         Dim s As New Site()
         s.Get(Root & "Sample29.aspx")
         Assert.Contains("__doPostBack(&#39;LinkSelector2&#39;,&#39;2&#39;)", s.Html)
         s.Post("__EVENTTARGET", "LinkSelector1", "__EVENTARGUMENT", "X")
-        Assert.Contains(name, Column(s, 3))
-        Assert.All(Column(s, 3), Sub(n) Assert.StartsWith("X", n, StringComparison.OrdinalIgnoreCase))
+        Assert.Contains(name, s.Column(3))
+        Assert.All(s.Column(3), Sub(n) Assert.StartsWith("X", n, StringComparison.OrdinalIgnoreCase))
         s.Post("__EVENTTARGET", "LinkSelector2", "__EVENTARGUMENT", "2")
-        Assert.Contains(name, Column(s, 3))
+        Assert.Contains(name, s.Column(3))
         Dim category = CStr(Site.Scalar("SELECT CategoryName FROM Categories WHERE CategoryID = 2"))
-        Assert.All(Column(s, 2), Sub(c) Assert.Equal(category, c))
+        Assert.All(s.Column(2), Sub(c) Assert.Equal(category, c))
         s.Post("__EVENTTARGET", "LinkSelector2", "__EVENTARGUMENT", "3")
         Assert.DoesNotContain(name, s.Html)
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
     Public Sub Sample29bFiltersByLetter()
-        Dim name = "Xq" & Unique()
-        Dim id = NewProduct(name)
+        Dim name = Site.Unique("Xq")
+        Dim id = Site.NewProduct(name)
         Dim s As New Site()
         s.Get(Root & "Sample29b.aspx")
         s.Post("__EVENTTARGET", "LinkSelector1", "__EVENTARGUMENT", "X")
-        Assert.Contains(name, Column(s, 2))
-        Assert.All(Column(s, 2), Sub(n) Assert.StartsWith("X", n, StringComparison.OrdinalIgnoreCase))
+        Assert.Contains(name, s.Column(2))
+        Assert.All(s.Column(2), Sub(n) Assert.StartsWith("X", n, StringComparison.OrdinalIgnoreCase))
         s.Post("__EVENTTARGET", "LinkSelector1", "__EVENTARGUMENT", "All")
-        Assert.Equal("Record (1..20) of 30", Range(s))
-        Site.Scalar("DELETE FROM Products WHERE ProductID = @p0", id)
+        Assert.Equal("Record (1..20) of 30", s.Range())
+        Site.DeleteProduct(id)
     End Sub
 
     <Fact>
@@ -334,16 +301,16 @@ Public Class Site004Part2Tests
     Public Sub Sample31PagersMoveTheGrid()
         Dim s As New Site()
         s.Get(Root & "Sample31.aspx")
-        Assert.Equal("Record (1..5) of 30", Range(s))
+        Assert.Equal("Record (1..5) of 30", s.Range())
         Assert.Contains("__doPostBack(&#39;Pager2$LinkSelector1&#39;,&#39;3&#39;)", s.Html)
         s.Post("__EVENTTARGET", "Pager1$LinkSelector1", "__EVENTARGUMENT", "3")
-        Assert.Equal("Record (11..15) of 30", Range(s))
+        Assert.Equal("Record (11..15) of 30", s.Range())
         Assert.Equal(2, s.Count("<span style=""font-weight:bold;"">3</span>"))
         s.Post("__EVENTTARGET", "Pager2$LinkSelector1", "__EVENTARGUMENT", ChrW(187))
-        Assert.Equal("Record (16..20) of 30", Range(s))
+        Assert.Equal("Record (16..20) of 30", s.Range())
         s.Post("__EVENTTARGET", "Pager1$LinkSelector1", "__EVENTARGUMENT", "Last")
-        Assert.Equal("Record (26..30) of 30", Range(s))
+        Assert.Equal("Record (26..30) of 30", s.Range())
         s.Post("__EVENTTARGET", "Pager2$LinkSelector1", "__EVENTARGUMENT", "First")
-        Assert.Equal("Record (1..5) of 30", Range(s))
+        Assert.Equal("Record (1..5) of 30", s.Range())
     End Sub
 End Class

@@ -21,10 +21,6 @@ Namespace System.Data.OleDb
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal cmdText As String)
-            CommandText = cmdText
-        End Sub
-
         Public Sub New(ByVal cmdText As String, ByVal connection As OleDbConnection)
             CommandText = cmdText
             _connection = connection

@@ -7,16 +7,8 @@ Namespace System.Data.OleDb
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal selectCommand As OleDbCommand)
-            Me.SelectCommand = selectCommand
-        End Sub
-
         Public Sub New(ByVal selectCommandText As String, ByVal selectConnectionString As String)
             Me.SelectCommand = New OleDbCommand(selectCommandText, New OleDbConnection(selectConnectionString))
-        End Sub
-
-        Public Sub New(ByVal selectCommandText As String, ByVal selectConnection As OleDbConnection)
-            Me.SelectCommand = New OleDbCommand(selectCommandText, selectConnection)
         End Sub
 
         Public Shadows Property SelectCommand() As OleDbCommand

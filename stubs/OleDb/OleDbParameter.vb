@@ -20,7 +20,7 @@ Namespace System.Data.OleDb
         Private _sourceColumnNullMapping As Boolean
         Private _sourceVersion As DataRowVersion = DataRowVersion.Current
 
-        Public Sub New()
+        Friend Sub New()
         End Sub
 
         Public Sub New(ByVal name As String, ByVal dataType As OleDbType)

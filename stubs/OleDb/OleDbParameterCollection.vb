@@ -15,10 +15,6 @@ Namespace System.Data.OleDb
             Return value
         End Function
 
-        Public Overloads Function Add(ByVal parameterName As String, ByVal oleDbType As OleDbType) As OleDbParameter
-            Return Add(New OleDbParameter(parameterName, oleDbType))
-        End Function
-
         Public Overloads Function Add(ByVal parameterName As String, ByVal oleDbType As OleDbType, ByVal size As Integer) As OleDbParameter
             Return Add(New OleDbParameter(parameterName, oleDbType, size))
         End Function

@@ -1,4 +1,3 @@
-
 Namespace Internal
 
     ''' <summary>

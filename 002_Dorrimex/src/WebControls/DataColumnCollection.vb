@@ -1,5 +1,3 @@
-
-
 Namespace WebControls
 
 	Public Class DataColumnCollection

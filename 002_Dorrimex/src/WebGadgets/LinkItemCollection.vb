@@ -1,5 +1,3 @@
-
-
 Namespace WebGadgets
 
     Public Class LinkItemCollection
