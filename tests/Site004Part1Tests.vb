@@ -34,11 +34,13 @@ Public Class Site004Part1Tests
         Assert.Contains("(unlicensed copy)", s.Html)
     End Sub
 
-    <Fact>
-    Public Sub Sample2EditsAProduct()
-        Dim id = Site.NewProduct(Site.Unique("0 S2 "))
-        Dim s = Site.EditRecord(Root & "Sample2.aspx", id)
-        Dim name = Site.Unique("0 S2 edited ")
+    <Theory>
+    <InlineData("Sample2.aspx")>
+    <InlineData("Sample28.aspx")>
+    Public Sub Sample2And28EditAProduct(page As String)
+        Dim id = Site.NewProduct(Site.Unique("0 " & page & " "))
+        Dim s = Site.EditRecord(Root & page, id)
+        Dim name = Site.Unique("0 " & page & " edited ")
         s.Save("Dorrimex1_Form_ProductName", name)
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Equal(name, Site.ProductName(id))

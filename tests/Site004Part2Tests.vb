@@ -238,17 +238,6 @@ Public Class Site004Part2Tests
     End Sub
 
     <Fact>
-    Public Sub Sample28EditsAProduct()
-        Dim id = Site.NewProduct(Site.Unique("0 S28 "))
-        Dim s = Site.EditRecord(Root & "Sample28.aspx", id)
-        Dim name = Site.Unique("0 S28 edited ")
-        s.Save("Dorrimex1_Form_ProductName", name)
-        Assert.Contains("[Record saved ok]", s.Html)
-        Assert.Equal(name, Site.ProductName(id))
-        Site.DeleteProduct(id)
-    End Sub
-
-    <Fact>
     Public Sub Sample29FiltersByLetterAndCategory()
         Dim name = Site.Unique("Xq")
         Dim id = Site.NewProduct(name, 1, 2)

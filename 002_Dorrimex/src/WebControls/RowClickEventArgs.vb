@@ -1,17 +1,9 @@
 Namespace WebControls
+''' <summary>
+''' SelectRowClick's arguments: PrimaryKeyValues holds the clicked row's primary key values,
+''' joined by commas.
+''' </summary>
 Public Class RowClickEventArgs
-    Inherits EventArgs
-    ''' <summary>
-    ''' The clicked row's primary key values, joined by commas. Starts as String.Empty.
-    ''' </summary>
-    Private _primaryKeyValues As String = String.Empty
-    Public Property PrimaryKeyValues() As String
-        Get
-            Return _primaryKeyValues
-        End Get
-        Set(ByVal Value As String)
-            _primaryKeyValues = Value
-        End Set
-    End Property
+    Inherits UpdateRecordEventArgs
 End Class
 End Namespace
