@@ -54,7 +54,7 @@ mkdir -p "$state"
 conf=$state/nginx.conf
 {
   echo "pid $state/nginx.pid; error_log $state/nginx-error.log; events {}"
-  echo "http { access_log off; client_body_temp_path $state; fastcgi_temp_path $state;"
+  echo "http { access_log off; client_body_temp_path $state; fastcgi_temp_path $state; charset utf-8;"
   for s in $sites; do
     port=${s%%:*}; dir=${s#*:}
     echo "server { listen 127.0.0.1:$port; root $root/$dir/src; location / {"

@@ -142,6 +142,23 @@ Public Class Site003Tests
     End Sub
 
     <Fact>
+    Public Sub Sample11ShowsTheSavedEmployeeAndSavesItAgain()
+        Dim s As New Site()
+        s.OpenAddForm(Root & "Sample11.aspx")
+        Dim last = Site.Unique("Last ")
+        s.Save("Dorrimex1_Form_LastName", last, "Dorrimex1_Form_FirstName", "Ann")
+        Assert.Contains("[New record saved ok]", s.Html)
+        Dim id = CStr(Site.Scalar("SELECT EmployeeID FROM Employees WHERE LastName = @p0", last))
+        Assert.Equal(id, Site.FormFields(s.Html)("Dorrimex1_Form_EmployeeID"))
+        Assert.Equal("", Site.FormFields(s.Html)("Dorrimex1FormInsert"))
+        s.Save("Dorrimex1_Form_City", "Oslo")
+        Assert.Contains("[Record saved ok]", s.Html)
+        Assert.Equal(1L, CLng(Site.Scalar("SELECT COUNT(*) FROM Employees WHERE LastName = @p0", last)))
+        Assert.Equal("Oslo", CStr(Site.Scalar("SELECT City FROM Employees WHERE EmployeeID = @p0", id)))
+        Site.Scalar("DELETE FROM Employees WHERE LastName = @p0", last)
+    End Sub
+
+    <Fact>
     Public Sub ExcelIconDownloadsTheGrid()
         Dim s As New Site()
         s.Get(Root & "Sample1.aspx")

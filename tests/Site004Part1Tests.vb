@@ -3,14 +3,14 @@ Public Class Site004Part1Tests
     Private Const Root As String = Site.Site004
 
     ''' <summary>A customer of our own with two orders.</summary>
-    Private Shared Function NewCustomerWithOrders() As String
+    Friend Shared Function NewCustomerWithOrders() As String
         Dim id = "Z" & Site.Unique().Substring(0, 4).ToUpperInvariant()
         Site.Scalar("INSERT INTO Customers (CustomerID, CompanyName) VALUES (@p0, @p1)", id, "0 Test " & id)
         Site.Scalar("INSERT INTO Orders (CustomerID, EmployeeID, OrderDate) VALUES (@p0, 1, '2024-01-02'), (@p0, 1, '2024-01-03')", id)
         Return id
     End Function
 
-    Private Shared Sub DeleteCustomer(id As String)
+    Friend Shared Sub DeleteCustomer(id As String)
         Site.Scalar("DELETE FROM Orders WHERE CustomerID = @p0", id)
         Site.Scalar("DELETE FROM Customers WHERE CustomerID = @p0", id)
     End Sub
@@ -32,6 +32,13 @@ Public Class Site004Part1Tests
         s.Get(Root & "Sample1.aspx")
         Assert.Contains("Record (1..20) of 30", s.Html)
         Assert.Contains("(unlicensed copy)", s.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PagesNameUtf8()
+        Dim s As New Site()
+        s.Get(Root & "Sample28.aspx")
+        Assert.Contains("charset=utf-8", s.ContentType, StringComparison.OrdinalIgnoreCase)
     End Sub
 
     <Theory>

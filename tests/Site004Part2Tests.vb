@@ -286,6 +286,54 @@ Public Class Site004Part2Tests
         Assert.Contains("Files per full&nbsp;", s.Html)
     End Sub
 
+    ''' <summary>Row clicks (8b, 9b), a filter (29) and a pager (31) after a record's form was opened.</summary>
+    <Fact>
+    Public Sub RowClicksFiltersAndPagersLeaveTheOpenForm()
+        Dim a = Site.NewProduct(Site.Unique("0 S8b A ")), b = Site.NewProduct(Site.Unique("0 S8b B "))
+        Dim s As New Site()
+        s.Get(Root & "Sample8b.aspx")
+        s.Post("Dorrimex1RowClick", CStr(a))
+        Dim nameA = Site.Unique("0 S8b A saved ")
+        s.Post("Dorrimex2FormEdit", "", "Dorrimex2FormUpdate", "Save", "Dorrimex2_Form_ProductName", nameA)
+        s.Post("Dorrimex1RowClick", CStr(b))
+        Assert.Contains("name=""Dorrimex2_Form_ProductName"" value=""" & Site.ProductName(b) & """", s.Html)
+        Dim nameB = Site.Unique("0 S8b B saved ")
+        s.Post("Dorrimex2FormEdit", "", "Dorrimex2FormUpdate", "Save", "Dorrimex2_Form_ProductName", nameB)
+        Assert.Equal(nameA, Site.ProductName(a))
+        Assert.Equal(nameB, Site.ProductName(b))
+        Site.DeleteProduct(a)
+        Site.DeleteProduct(b)
+
+        Dim one = Site004Part1Tests.NewCustomerWithOrders(), two = Site004Part1Tests.NewCustomerWithOrders()
+        s.Get(Root & "Sample9b.aspx")
+        s.Post("Dorrimex1RowClick", one)
+        Dim order = Regex.Match(s.Html, "__axpformopen\(this, '2','','(\d+)','1',false\)").Groups(1).Value
+        s.Post("Dorrimex2FormDisplay", "FORMONEREC", "Dorrimex2PK", order, "Dorrimex2Bookmark", "1", "Dorrimex2CurrRecord", "1")
+        Assert.Contains("name=""Dorrimex2_Form_OrderID"" value=""" & order & """", s.Html)
+        s.Post("Dorrimex1RowClick", two)
+        Assert.Equal(0, s.Count("name=""Dorrimex2_Form_"))
+        Assert.Equal(2, s.Count("elrenex2cell_\d+_2""[^>]*>" & two & "<"))
+        Site004Part1Tests.DeleteCustomer(one)
+        Site004Part1Tests.DeleteCustomer(two)
+
+        s.Get(Root & "Sample29.aspx")
+        s.Post("__EVENTTARGET", "LinkSelector1", "__EVENTARGUMENT", "B")
+        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", "", "Dorrimex1Bookmark", "2", "Dorrimex1CurrRecord", "2")
+        Assert.Matches("Record 2 of \d+", s.Html)
+        s.Post("__EVENTTARGET", "LinkSelector1", "__EVENTARGUMENT", "G")
+        Dim g = CLng(Site.Scalar("SELECT COUNT(*) FROM Products WHERE ProductName LIKE 'G%'"))
+        Assert.Equal($"Record (1..{g}) of {g}", s.Range())
+        Assert.All(s.Column(3), Sub(n) Assert.StartsWith("G", n))
+
+        s.Get(Root & "Sample31.aspx")
+        s.Post("__EVENTTARGET", "Pager1$LinkSelector1", "__EVENTARGUMENT", "2")
+        s.Post("Dorrimex1FormDisplay", "FORMONEREC", "Dorrimex1PK", "", "Dorrimex1Bookmark", "7", "Dorrimex1CurrRecord", "7")
+        Assert.Contains("Record 7 of 30", s.Html)
+        s.Post("__EVENTTARGET", "Pager1$LinkSelector1", "__EVENTARGUMENT", "4")
+        Assert.Equal("Record (16..20) of 30", s.Range())
+        Assert.Equal({"16", "17", "18", "19", "20"}, s.Column(1))
+    End Sub
+
     <Fact>
     Public Sub Sample31PagersMoveTheGrid()
         Dim s As New Site()

@@ -588,8 +588,8 @@ L0:
                             strRetVal = False
                         End If
                         ' Only pass-1 values are shown to the page, so the WHERE key values cannot
-                        ' be changed through UpdateFields.
-                        If iPass = 1 Then
+                        ' be changed through UpdateFields; binary columns have no parameter.
+                        If iPass = 1 AndAlso Not IsBinaryFieldOleDBType(GetDbSchemaProviderType(dbSchema, sField)) Then
                             UpdateFields.Add(sField, valu)
                         End If
                     End If

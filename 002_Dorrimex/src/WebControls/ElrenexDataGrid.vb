@@ -732,6 +732,15 @@ Namespace WebControls
                 GridPrepareData()
             End If
 
+            ' A clicked grid row posts its primary key values in "RowClick" (__axprowclick). It is
+            ' raised here, once this grid's data is prepared, so that a handler's ClearState or
+            ' mode reaches the grids that load after this one before they read the request.
+            If mSC.Request("Dorrimex" & mvarTag & "RowClick") <> "" Then
+                Dim eRow As New RowClickEventArgs
+                eRow.PrimaryKeyValues = mSC.Request("Dorrimex" & mvarTag & "RowClick")
+                OnSelectRowClick(eRow)
+            End If
+
         End Sub
 
         'Verifies that requirements are met before rendering the grid
@@ -898,13 +907,6 @@ Namespace WebControls
                 OnListClick(System.EventArgs.Empty)
             ElseIf mSC.Request("Dorrimex" & mvarTag & "FormView") <> "" Then
                 OnCloseClick(System.EventArgs.Empty)
-            End If
-
-            ' A clicked grid row posts its primary key values in "RowClick" (__axprowclick).
-            If mSC.Request("Dorrimex" & mvarTag & "RowClick") <> "" Then
-                Dim eRow As New RowClickEventArgs
-                eRow.PrimaryKeyValues = mSC.Request("Dorrimex" & mvarTag & "RowClick")
-                OnSelectRowClick(eRow)
             End If
 
         End Sub

@@ -152,6 +152,10 @@ Partial Public Class ElrenexDataGrid
                 If Left(strMode, 4) = "form" Then
                     ' Any form mode also sets the form display setting to FORMONEREC.
                     mVarFormDisplay = "FORMONEREC"
+                Else
+                    ' Grid mode leaves the single-record form that the request may have asked for.
+                    mVarFormDisplay = ""
+                    mbFormOneDisplay = False
                 End If
             End If
         End Set
@@ -481,6 +485,8 @@ Partial Public Class ElrenexDataGrid
             Return (CurrRecord - 1) \ mvarRecordsPerPage
         End Get
         Set(ByVal Value As Integer)
+            ' A page is a page of the grid, so a single-record form is left.
+            CurrentMode = "grid"
             CurrRecord = Value * mvarRecordsPerPage + 1
         End Set
     End Property
