@@ -733,8 +733,9 @@ Namespace WebControls
             End If
 
             ' A clicked grid row posts its primary key values in "RowClick" (__axprowclick). It is
-            ' raised here, once this grid's data is prepared, so that a handler's ClearState or
-            ' mode reaches the grids that load after this one before they read the request.
+            ' raised here, after this grid's data is prepared (a data-bound grid prepares it later,
+            ' in DataBind), so that a handler's ClearState or mode reaches the grids that load
+            ' after this one before they read the request.
             If mSC.Request("Dorrimex" & mvarTag & "RowClick") <> "" Then
                 Dim eRow As New RowClickEventArgs
                 eRow.PrimaryKeyValues = mSC.Request("Dorrimex" & mvarTag & "RowClick")
