@@ -145,9 +145,11 @@ Public Class Site003Tests
     Public Sub Sample11ShowsTheSavedEmployeeAndSavesItAgain()
         Dim s As New Site()
         s.OpenAddForm(Root & "Sample11.aspx")
-        Dim last = Site.Unique("Last ")
+        Dim last = Site.Unique("Last ") & " & Co"
         s.Save("Dorrimex1_Form_LastName", last, "Dorrimex1_Form_FirstName", "Ann")
         Assert.Contains("[New record saved ok]", s.Html)
+        Assert.Contains("name=""Dorrimex1_Form_LastName"" value=""" & WebUtility.HtmlEncode(last) & """", s.Html)
+        Assert.Contains(">Ann " & WebUtility.HtmlEncode(last) & vbCrLf, s.Html)
         Dim id = CStr(Site.Scalar("SELECT EmployeeID FROM Employees WHERE LastName = @p0", last))
         Assert.Equal(id, Site.FormFields(s.Html)("Dorrimex1_Form_EmployeeID"))
         Assert.Equal("", Site.FormFields(s.Html)("Dorrimex1FormInsert"))
@@ -155,6 +157,8 @@ Public Class Site003Tests
         Assert.Contains("[Record saved ok]", s.Html)
         Assert.Equal(1L, CLng(Site.Scalar("SELECT COUNT(*) FROM Employees WHERE LastName = @p0", last)))
         Assert.Equal("Oslo", CStr(Site.Scalar("SELECT City FROM Employees WHERE EmployeeID = @p0", id)))
+        s.Save("Dorrimex1_Form_BirthDate", "soon & later")
+        Assert.Contains(">soon &amp; later is not a valid date<", s.Html)
         Site.Scalar("DELETE FROM Employees WHERE LastName = @p0", last)
     End Sub
 
@@ -211,5 +215,7 @@ Public Class Site003Tests
         Assert.Contains("window.opener.SetDate(", s.Html)
         s.Post("__EVENTTARGET", "Cal", "__EVENTARGUMENT", CStr((New Date(2024, 3, 15) - New Date(2000, 1, 1)).Days))
         Assert.Matches("name=""datechosen""[^>]*value=""03/15/2024""", s.Html)
+        s.Get(Root & "Calendar.aspx?id=BirthDate&formname=Form1")
+        Assert.Matches("name=""datechosen""[^>]*value=""" & Date.Today.ToString("MM\/dd\/yyyy") & """", s.Html)
     End Sub
 End Class

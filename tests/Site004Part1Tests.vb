@@ -24,6 +24,8 @@ Public Class Site004Part1Tests
         Assert.Matches("name=""datechosen""[^>]*value=""3/15/2024""", s.Html)
         s.Post("__EVENTTARGET", "YearSelect", "YearSelect", "2020")
         Assert.Matches("name=""datechosen""[^>]*value=""3/1/2020""", s.Html)
+        s.Get(Root & "Calendar.aspx?id=BirthDate&formname=Form1")
+        Assert.Matches("name=""datechosen""[^>]*value=""" & Date.Today.ToString("M\/d\/yyyy") & """", s.Html)
     End Sub
 
     <Fact>

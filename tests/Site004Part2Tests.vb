@@ -85,6 +85,7 @@ Public Class Site004Part2Tests
         Assert.Contains("<textarea wrap style=""display:none""  id=""Dorrimex1_Form_Notes"" name=""Dorrimex1_Form_Notes"">Plain notes</textarea>", s.Html)
         s.Save("Dorrimex1_Form_Notes", "Speaks <b>Welsh</b>")
         Assert.Contains("[Record saved ok]", s.Html)
+        Assert.Contains("name=""Dorrimex1_Form_Notes"">Speaks &lt;b&gt;Welsh&lt;/b&gt;</textarea>", s.Html)
         Assert.Equal("Speaks <b>Welsh</b>", Employee(id, "Notes"))
         Site.Scalar("DELETE FROM Employees WHERE EmployeeID = @p0", id)
         s.Get(Root & "htmledit/editor.html")
@@ -214,27 +215,44 @@ Public Class Site004Part2Tests
         Assert.DoesNotContain("checked name='ElrenexDataGrid1Chk_", s.Html)
     End Sub
 
+    ''' <summary>Runs the checks while the product's name ends in " & Co", then gives it back its name.</summary>
+    Private Shared Sub WithAmpersandInName(id As String, checks As Action(Of String))
+        Dim name = Site.ProductName(CInt(id))
+        Site.Scalar("UPDATE Products SET ProductName = @p0 WHERE ProductID = @p1", name & " & Co", CInt(id))
+        Try
+            checks(name & " & Co")
+        Finally
+            Site.Scalar("UPDATE Products SET ProductName = @p0 WHERE ProductID = @p1", name, CInt(id))
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Sample27ShowsThePostedRow()
         Dim s As New Site()
         s.Get(Root & "Sample27.aspx")
-        Dim id = Regex.Match(s.Html, "<tr id=""elrenex1row_3""[^>]*onclick=""selectRow\(this, (\d+)\)""").Groups(1).Value
+        Dim id = Regex.Match(s.Html, "<tr id=""elrenex1row_4""[^>]*onclick=""selectRow\(this, (\d+)\)""").Groups(1).Value
         Assert.NotEqual("", id)
-        s.Post("ElrenexDataGrid1RowId", "row_" & id, "ElrenexDataGrid1DataVal", id)
-        Assert.Equal(id, Label(s, "Label1"))
-        Assert.Equal(id, Label(s, "Label2"))
-        Assert.Equal(Site.ProductName(CInt(id)), WebUtility.HtmlDecode(Label(s, "Label3")))
+        WithAmpersandInName(id, Sub(name)
+                                    s.Post("ElrenexDataGrid1RowId", "row_" & id, "ElrenexDataGrid1DataVal", id)
+                                    Assert.Equal(id, Label(s, "Label1"))
+                                    Assert.Equal(id, Label(s, "Label2"))
+                                    Assert.Equal(name, WebUtility.HtmlDecode(Label(s, "Label3")))
+                                    Assert.EndsWith(" &amp; Co", Label(s, "Label3"))
+                                End Sub)
     End Sub
 
     <Fact>
     Public Sub Sample27bShowsTheClickedRow()
         Dim s As New Site()
         s.Get(Root & "Sample27b.aspx")
-        Dim id = Regex.Match(s.Html, "<tr id=""elrenex1row_3""[^>]*onclick=""return __axprowclick\(this, '1','(\d+)'\)""").Groups(1).Value
+        Dim id = Regex.Match(s.Html, "<tr id=""elrenex1row_4""[^>]*onclick=""return __axprowclick\(this, '1','(\d+)'\)""").Groups(1).Value
         Assert.NotEqual("", id)
-        s.Post("Dorrimex1RowClick", id)
-        Assert.Equal(id, Label(s, "Label1"))
-        Assert.Equal(Site.ProductName(CInt(id)), WebUtility.HtmlDecode(Label(s, "Label2")))
+        WithAmpersandInName(id, Sub(name)
+                                    s.Post("Dorrimex1RowClick", id)
+                                    Assert.Equal(id, Label(s, "Label1"))
+                                    Assert.Equal(name, WebUtility.HtmlDecode(Label(s, "Label2")))
+                                    Assert.EndsWith(" &amp; Co", Label(s, "Label2"))
+                                End Sub)
     End Sub
 
     <Fact>
@@ -349,5 +367,8 @@ Public Class Site004Part2Tests
         Assert.Equal("Record (26..30) of 30", s.Range())
         s.Post("__EVENTTARGET", "Pager2$LinkSelector1", "__EVENTARGUMENT", "First")
         Assert.Equal("Record (1..5) of 30", s.Range())
+        s.Post("Dorrimex1maxrecords", "7")
+        s.Post("__EVENTTARGET", "Pager1$LinkSelector1", "__EVENTARGUMENT", "Last")
+        Assert.Equal("Record (29..30) of 30", s.Range())
     End Sub
 End Class

@@ -39,8 +39,8 @@ Public Class Calendar
             Cal.FirstDayOfWeek = System.Web.UI.WebControls.FirstDayOfWeek.Default
             Try
                 'default the calendar to show the passed in date
-                Cal.SelectedDate = Convert.ToDateTime(selected)
-                Cal.VisibleDate = Convert.ToDateTime(selected)
+                Cal.SelectedDate = DateTime.Parse(selected)
+                Cal.VisibleDate = DateTime.Parse(selected)
             Catch
                 'if a date was not passed in, just show today's date
                 Cal.SelectedDate = DateTime.Today

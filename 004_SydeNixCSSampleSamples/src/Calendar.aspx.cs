@@ -51,15 +51,15 @@ namespace SydeNixCSSample.Samples
         {
             if (!Page.IsPostBack)
             {
-                string selected = Request.QueryString["selected"].ToString();
+                string selected = Request.QueryString["selected"];
                 string id = Request.QueryString["id"].ToString();
                 string formname = Request.QueryString["formname"].ToString();
 
                 Cal.FirstDayOfWeek = FirstDayOfWeek.Default;
                 try
                 {
-                    Cal.SelectedDate = Convert.ToDateTime(selected );
-                    Cal.VisibleDate = Convert.ToDateTime(selected);
+                    Cal.SelectedDate = DateTime.Parse(selected);
+                    Cal.VisibleDate = DateTime.Parse(selected);
                 }
                 catch (Exception)
                 {

@@ -20,7 +20,7 @@ namespace SydeNixCSSample.Samples
 		private void Page_Load(object sender, System.EventArgs e)
 		{
 			ElrenexDataGrid1.ConnectionString = System.Configuration.ConfigurationSettings.AppSettings["ConnectionString"];
-			ElrenexDataGrid1.SQL = "Select * FROM Customers WHERE CustomerId='" + Request["CustomerId"].ToString().Replace("'", "''") + "'";
+			ElrenexDataGrid1.SQL = "Select * FROM Customers WHERE CustomerId='" + ("" + Request["CustomerId"]).Replace("'", "''") + "'";
 			ElrenexDataGrid1.EditSQL = "Select * FROM Customers";
 			ElrenexDataGrid1.EditOptions = "UPDATE NOVIEW";
 			ElrenexDataGrid1.DisplayType = "form";

@@ -52,7 +52,7 @@ namespace SydeNixCSSample.Samples {
 				string myPrimaryKeyValue = this.Request.Form["ElrenexDataGrid1DataVal"];
 				for (int i=0; i < ElrenexDataGrid1.CurrentDataView.Count; i++) {
 					if (ElrenexDataGrid1.CurrentDataView[i]["ProductID"].ToString()==myPrimaryKeyValue) {
-						Label3.Text = ElrenexDataGrid1.CurrentDataView[i]["ProductName"].ToString();
+						Label3.Text = Server.HtmlEncode(ElrenexDataGrid1.CurrentDataView[i]["ProductName"].ToString());
 						break;
 					} else {
 						Label3.Text = "none";

@@ -49,7 +49,7 @@ namespace SydeNixCSSample.Samples {
 			// matches.
 			for (int i=0; i < this.ElrenexDataGrid1.CurrentDataView.Count; i++) {
 				if (this.ElrenexDataGrid1.CurrentDataView[i]["ProductId"].ToString()==mykeyvalue) {
-					Label2.Text = this.ElrenexDataGrid1.CurrentDataView[i]["ProductName"].ToString();
+					Label2.Text = Server.HtmlEncode(this.ElrenexDataGrid1.CurrentDataView[i]["ProductName"].ToString());
 					break;
 				}
 			}

@@ -136,10 +136,10 @@ namespace SydeNixCSSample.Samples{
 		/// <param name="e"></param>
 		private void ElrenexDataGrid1_Load(object sender, System.EventArgs e)
 		{
-			// Integer division drops a final partial page; for example 30 records at 7 per page
-			// gives 4 pages, not 5.
-			Pager1.NumberOfPages = recordCount / ElrenexDataGrid1.PageSize;
-			Pager2.NumberOfPages = recordCount / ElrenexDataGrid1.PageSize;
+			// A final partial page counts as a page; for example 30 records at 7 per page give 5
+			// pages.
+			Pager1.NumberOfPages = (recordCount + ElrenexDataGrid1.PageSize - 1) / ElrenexDataGrid1.PageSize;
+			Pager2.NumberOfPages = (recordCount + ElrenexDataGrid1.PageSize - 1) / ElrenexDataGrid1.PageSize;
 		}
 
 	}

@@ -127,6 +127,8 @@ Namespace ElrenexUITypeEditor
                 ' Blocks until the drop-down closes, either through ValueChanged on a selection or
                 ' when the user dismisses it.
                 edSvc.DropDownControl(lstBoxDropDown)
+                ' Dismissed without a pick, the property keeps its value.
+                If lstBoxDropDown.SelectedItem Is Nothing Then Return value
                 Return lstBoxDropDown.SelectedItem
             End If
 

@@ -186,7 +186,7 @@ Public Class AxUtil
                     tmpSlutt = Len(slist) + 1
                 End If
                 'Henter ut string fra tmpStart->tmpSlut
-                If tmpStart > 0 And tmpSlutt - tmpStart > 1 Then
+                If tmpStart > 0 And tmpSlutt - tmpStart > 0 Then
                     tmpRetur = Mid(slist, tmpStart, tmpSlutt - tmpStart)
                 End If
             End If

@@ -61,7 +61,7 @@ Public Class DbUtil
 
         count = 0
 
-        While reader.Read() And count < MaxRows
+        While count < MaxRows AndAlso reader.Read()
             ReturnRow = ReturnDataTable.NewRow()
             For colcount = 0 To reader.FieldCount - 1
                 ReturnRow(colcount) = reader.GetValue(colcount)

@@ -20,6 +20,7 @@ Public Class FieldUtil
 		Dim fi As FieldInfo
 
 		Try
+			If obj Is Nothing Then Return ""
 			t = obj.GetType
 			pi = t.GetProperty(FieldName)
 
@@ -30,11 +31,11 @@ Public Class FieldUtil
 					Return "No such value " & FieldName
 				End If
 
-				Return fi.GetValue(obj).ToString
+				Return Convert.ToString(fi.GetValue(obj))
 			End If
 
 			'what about the case when there are optional parameters (or our styled optional only ) ?
-			Return pi.GetValue(obj, Nothing).ToString 'index is not providable
+			Return Convert.ToString(pi.GetValue(obj, Nothing)) 'index is not providable
 
 		Catch ex As Exception
 			Return ex.Message
@@ -59,21 +60,23 @@ Public Class FieldUtil
 		Dim fi As FieldInfo
 
 		Try
+			If obj Is Nothing Then Return ""
 			t = obj.GetType
-			pi = t.GetProperty(CStr(Index))
+			'the index counts the public properties first, then the public fields
+			If Index < t.GetProperties().Length Then pi = t.GetProperties()(Index)
 
 			If pi Is Nothing OrElse Not pi.CanRead Then
 				'find the field
-				fi = t.GetField(CStr(Index))
+				If Index >= t.GetProperties().Length AndAlso Index - t.GetProperties().Length < t.GetFields().Length Then fi = t.GetFields()(Index - t.GetProperties().Length)
 				If fi Is Nothing Then
 					Return "No such value " & Index
 				End If
 
-				Return fi.GetValue(obj).ToString
+				Return Convert.ToString(fi.GetValue(obj))
 			End If
 
 			'what about the case when there are optional parameters (or our styled optional only ) ?
-			Return pi.GetValue(obj, Nothing).ToString()
+			Return Convert.ToString(pi.GetValue(obj, Nothing))
 
 		Catch ex As Exception
 			Return ex.Message

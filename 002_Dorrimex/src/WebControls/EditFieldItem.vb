@@ -135,11 +135,9 @@ Namespace WebControls
                 End Select
             End Get
             Set(ByVal Value As Boolean)
-                If _disabled = TriState.UseDefault Then
-                    If Value = True Then
-                        _disabled = TriState.True
-                    Else : _disabled = TriState.False
-                    End If
+                If Value = True Then
+                    _disabled = TriState.True
+                Else : _disabled = TriState.False
                 End If
             End Set
         End Property

@@ -242,8 +242,8 @@ errH:
 
             Dim sFieldName As String
             Dim oRE As HtmlEditor
-            Dim sCols As String
-            Dim sRows As String
+            Dim sCols As String = "60"
+            Dim sRows As String = "5"
             Dim sPopup As String
             Dim sSize As String
             Dim bMultiLine As Boolean
@@ -285,12 +285,12 @@ errH:
                     Else
                         objUpdateValue = GetEditFieldUpdateValue(sFld)
                         If Not objUpdateValue Is Nothing Then
-                            sFieldContent = CStr(objUpdateValue)
+                            sFieldContent = HttpUtility.HtmlEncode(CStr(objUpdateValue))
                         Else
                             If reader.IsDBNull(iCol) Then
                                 sFieldContent = ""
                             Else
-                                sFieldContent = reader.GetString(iCol)
+                                sFieldContent = HttpUtility.HtmlEncode(reader.GetString(iCol))
                                 If sFieldContent = "" Then
                                     sFieldContent = ""
                                 ElseIf mvarMemoFieldLimit > -1 Then
@@ -364,7 +364,7 @@ errH:
                                     sFieldContent = ""
                                 End If
                             End If
-                            sFieldValue = "<input type=""checkbox"" class=""ElrenexDbCheckBox""" & sNameAndId & sFieldContent & ">"
+                            sFieldValue = sFieldValue & sFieldContent & ">"
                         Else
                             objUpdateValue = GetEditFieldUpdateValue(sFld)
                             If Not objUpdateValue Is Nothing Then
@@ -472,7 +472,7 @@ errH:
                                 End If
                                 If mbFormCopy And Not IsCopyField(sFld) Then sFieldContent = ""
                                 If Not sFieldContent = "" Then
-                                    sFieldContent = Replace(sFieldContent, """", "&quot;")
+                                    sFieldContent = HttpUtility.HtmlEncode(sFieldContent)
                                 End If
                             End If
                         End If

@@ -173,12 +173,12 @@ Namespace WebControls
 				If IsDBNull(dr.Item(0)) Then
 					code = ""
 				Else
-					code = CType(dr.Item(0), String)
+					code = HttpUtility.HtmlEncode(CType(dr.Item(0), String))
 				End If
 				If IsDBNull(dr.Item(1)) Then
 					desc = ""
 				Else
-					desc = CType(dr.Item(1), String)
+					desc = HttpUtility.HtmlEncode(CType(dr.Item(1), String))
 				End If
 
 				If code = sFieldValue Then
@@ -385,7 +385,7 @@ err_Renamed:
 
 		'   |System.Byte || 0 || 255 || Uint8 || DBTYPE_UI1
 		Private Function IsNumericOleDBType(ByVal datatype As String) As Boolean
-			If InStr("DBTYPE_I2, DBTYPE_I4, DBTYPE_I8, DBTYPE_R4, DBTYPE_R8, DBTYPE_CY, DBTYPE_BOOL, VARIANT_BOOL, DBTYPE_DECIMAL, DBTYPE_UI1, DBTYPE_I1, DBTYPE_UI2, DBTYPE_UI4, DBTYPE_UI8, DBTYPE_BYTES, DBTYPE_NUMERIC, DBTYPE_VARNUMERIC", datatype) > 0 Then
+			If Array.IndexOf(Split("DBTYPE_I2, DBTYPE_I4, DBTYPE_I8, DBTYPE_R4, DBTYPE_R8, DBTYPE_CY, DBTYPE_BOOL, VARIANT_BOOL, DBTYPE_DECIMAL, DBTYPE_UI1, DBTYPE_I1, DBTYPE_UI2, DBTYPE_UI4, DBTYPE_UI8, DBTYPE_NUMERIC, DBTYPE_VARNUMERIC", ", "), datatype) >= 0 Then
 				Return True
 			Else
 				Return False

@@ -409,7 +409,7 @@ ErrorTrap:
     'remember to efficiently compute string only once at a time.
     Dim strOutput As String = GetStdDbFieldStringRaw(reader, Index)
     Dim strFormatter As String = GridColumns(CInt(Index)).FormatCellFunction
-    GetFormatCellString(strOutput, strFormatter)
+    Return GetFormatCellString(strOutput, strFormatter)
   End Function
 #End Region
 

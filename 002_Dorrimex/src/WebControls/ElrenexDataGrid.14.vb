@@ -40,7 +40,7 @@ Namespace WebControls
                 ' This is the number of arguments after the function name, so "ROUND<delimiter>2"
                 ' gives 1. Each function accepts only the counts its Select lists.
                 intActiveCellColumn = UBound(strParameters)
-                strExpressionToInvoke = UCase(strParameters(0))
+                strExpressionToInvoke = UCase(Trim(strParameters(0)))
                 Select Case strExpressionToInvoke
                     ' REGEXPREPLACE is left untrimmed because it reparses formatDefinition itself
                     ' instead of using the split parameters.
@@ -427,8 +427,10 @@ errHandler:
                 End If
             Else
                 If column.DataType.ToString() = "System.DateTime" Or column.DataType.ToString() = "System.TimeSpan" Then
-                    If IsDBNull(row(index)) Or Not IsDate(row(index)) Then
+                    If IsDBNull(row(index)) Or Not (IsDate(row(index)) Or TypeOf row(index) Is TimeSpan) Then
                         vals = "&nbsp;"
+                    ElseIf TypeOf row(index) Is TimeSpan Then
+                        vals &= HttpUtility.HtmlEncode(row(index).ToString())
                     Else
                         vals &= HttpUtility.HtmlEncode(CStr(row(index)))
                     End If
@@ -551,8 +553,10 @@ errHandler:
 
             Else
                 If column.DataType.ToString() = "System.DateTime" Or column.DataType.ToString() = "System.TimeSpan" Then
-                    If IsDBNull(row(index)) Or Not IsDate(row(index)) Then
+                    If IsDBNull(row(index)) Or Not (IsDate(row(index)) Or TypeOf row(index) Is TimeSpan) Then
                         vals = ""
+                    ElseIf TypeOf row(index) Is TimeSpan Then
+                        vals &= row(index).ToString()
                     Else
                         vals &= CStr(row(index))
                     End If

@@ -802,9 +802,9 @@ ErrorHandler:
          Dim i As Integer
          Dim strList As String = String.Empty
          For i = 0 To GridColumns(Column).FormatCellFunction.Length - 1
-            strList = strList & "(" + i + "): " & GridColumns(Column).FormatCellFunction
+            strList = strList & "(" & i & "): " & GridColumns(Column).FormatCellFunction
          Next
-         Return strRet
+         Return strList
       End Get
    End Property
 

@@ -216,13 +216,13 @@ Namespace WebControls
                 'Free for all cell formatting
                 If Trim(mvarGridFreeFormatCellIdx) <> "" Then
                     For i = 0 To UBound(marrGridFreeCell) Step 2
-                        GridColumns.Item(CInt(marrGridFreeCell(i))).FreeFormatCell = marrGridFreeCell(i + 1)
+                        FormViewColumns.Item(CInt(marrGridFreeCell(i))).FreeFormatCell = marrGridFreeCell(i + 1)
                     Next i
                 End If
                 'CellFormatFunctions Attributes
                 If Trim(mvarGridFormatCellIdx) <> "" Then
                     For i = 0 To UBound(marrGridFormatCell) Step 2
-                        GridColumns.Item(CInt(marrGridFormatCell(i))).FormatCellFunction = marrGridFormatCell(i + 1)
+                        FormViewColumns.Item(CInt(marrGridFormatCell(i))).FormatCellFunction = marrGridFormatCell(i + 1)
                     Next i
                 End If
             End If
@@ -230,13 +230,13 @@ Namespace WebControls
                 'Cell Attributes
                 If Trim(mvarGridColAttributesIdx) <> "" Then
                     For i = 0 To UBound(marrGridColAttributes) Step 2
-                        GridColumns.Item(CInt(marrGridColAttributes(i))).CellHtmlAttributes = marrGridColAttributes(i + 1)
+                        FormViewColumns.Item(CInt(marrGridColAttributes(i))).CellHtmlAttributes = marrGridColAttributes(i + 1)
                     Next i
                 End If
                 'Col Head Attributes
                 If Trim(mvarGridColHeadAttributesIdx) <> "" Then
                     For i = 0 To UBound(marrGridColHeadAttributes) Step 2
-                        GridColumns.Item(CInt(marrGridColHeadAttributes(i))).GridHeadHtmlAttributes = marrGridColHeadAttributes(i + 1)
+                        FormViewColumns.Item(CInt(marrGridColHeadAttributes(i))).GridHeadHtmlAttributes = marrGridColHeadAttributes(i + 1)
                     Next i
                 End If
             End If

@@ -257,6 +257,7 @@ L0:
 
             '--- Get new DbSchema
             dbSchema = RetrieveDBSchemaUsingReader(EditSQL)
+            If dbSchema Is Nothing Then Return False
 
             ' The ACCESS schema is reloaded with FillSchema when none is cached or the data source
             ' is internal. The delete and update below use dbSchema, not this table.
@@ -328,7 +329,7 @@ L0:
 
             '--- Total Number of characters After " FROM ", To Be returned : the table name
             If iWhere > 0 Then
-                iTotal = EditSQL.Length - iWhere
+                iTotal = iWhere - i2
             Else
                 iTotal = EditSQL.Length - i2 + 1
             End If
@@ -350,7 +351,7 @@ L0:
             Dim do_add As Boolean
             Dim bReadOnly As Boolean
             Dim valu As String
-            Dim iNumFields, iCount, iPass As Integer
+            Dim iNumFields, iCount, iPass, iPK As Integer
 
             '---Get one new record
             Dim dr As DataRow
@@ -496,7 +497,7 @@ L0:
             UpdateFields.Clear()
             ' Update runs two passes and insert runs one. OLE DB binds "?" placeholders by
             ' position, so pass 1 binds the SET (or VALUES) columns and pass 2 binds the WHERE
-            ' keys after them, one per PK column in schema order.
+            ' keys after them, one per PK column in EditPrimaryKeys order.
             For iPass = 1 To startCount
                 iCount = 1
                 For Each dr In dbSchema.Rows
@@ -506,7 +507,10 @@ L0:
                     Else
                         If IsPKField(sField) Then
                             ' The WHERE uses the values the row was loaded with, so an edited key
-                            ' still finds the original row.
+                            ' still finds the original row. Keys are bound in EditPrimaryKeys
+                            ' order, the order of the WHERE placeholders.
+                            sField = arrPK(iPK)
+                            iPK += 1
                             valu = GetPrevValue(sField)
                         End If
                     End If
@@ -516,6 +520,11 @@ L0:
                         do_add = True
 
                         If IsPKField(sField) Then
+                            ' Without a new-PK statement a read-only key is left out, as in the
+                            ' column list.
+                            If Trim(mstrEditNewPKStatement) = "" Then
+                                do_add = Not (EditFieldReadOnly(sField, iCount) Or GetDbSchemaIsReadOnly(dbSchema, sField) Or GetEditFieldIsReadOnly(sField))
+                            End If
                             For i = 0 To UBound(arrPK)
                                 If UCase(sField) = UCase(arrPK(i)) AndAlso Trim(mstrEditNewPKStatement) <> "" Then
                                     '--- Handle New Autonumber/Autoincrement PK

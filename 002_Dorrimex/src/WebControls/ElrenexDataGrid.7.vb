@@ -48,7 +48,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = strFieldValue
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a valid date</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a valid date</span>&nbsp;"
                             AddCmdParameter = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -73,7 +73,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = CDbl(strFieldValue)
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a number</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a number</span>&nbsp;"
                             AddCmdParameter = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -98,7 +98,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = strFieldValue
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a number</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a number</span>&nbsp;"
                             AddCmdParameter = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -123,7 +123,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = strFieldValue
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a valid whole number</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a valid whole number</span>&nbsp;"
                             AddCmdParameter = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -207,7 +207,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = strFieldValue
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a valid date</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a valid date</span>&nbsp;"
                             SetCmdParameterValue = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -230,7 +230,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = CDbl(strFieldValue)
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a number</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a number</span>&nbsp;"
                             SetCmdParameterValue = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -253,7 +253,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = strFieldValue
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a number</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a number</span>&nbsp;"
                             SetCmdParameterValue = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -276,7 +276,7 @@ Namespace WebControls
                             debugParamValues = debugParamValues & "<br>" & strFieldName & "=" & strFieldValue
                             dbParam.Value = strFieldValue
                         Else
-                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & strFieldValue & " is not a valid whole number</span>&nbsp;"
+                            mstrUpdateMessage = "&nbsp;<span class=""AXDBUpdateErrorMessage"">" & System.Web.HttpUtility.HtmlEncode(strFieldValue) & " is not a valid whole number</span>&nbsp;"
                             SetCmdParameterValue = False
                             ResetCurrPKValuesRequest()
                             Exit Function
@@ -457,7 +457,7 @@ Namespace WebControls
                 strSQLPK = Replace(strSQLPK, "[", "")
                 strSQLPK = Replace(strSQLPK, "]", "")
             End If
-            If InStr(UCase(strSQL), " WHERE ") > 0 Then
+            If InStr(UCase(strSQL), " WHERE ") > 0 Or InStr(UCase(strSQL), " ORDER BY ") > 0 Or InStr(UCase(strSQL), " GROUP BY ") > 0 Then
                 GetSqlPK = "SELECT * FROM (" & strSQL & ") AXTEMPTABLE WHERE " & strSQLPK
             Else
                 GetSqlPK = strSQL & " WHERE " & strSQLPK

@@ -146,8 +146,8 @@ Partial Public Class ElrenexDataGrid
             ' Only these three values are accepted, compared trimmed and case-insensitive.
             ' Anything else, including formadd, is ignored without error.
             If strMode = "formview" Or strMode = "formedit" Or strMode = "grid" Then
-                ' The value is stored as passed, not the trimmed lower-case copy tested above.
-                mstrMode = Value
+                ' The trimmed lower-case copy is stored, as the getter's checks expect.
+                mstrMode = strMode
 
                 If Left(strMode, 4) = "form" Then
                     ' Any form mode also sets the form display setting to FORMONEREC.
@@ -681,6 +681,8 @@ L0:
         End If
         If mCurrentDataView IsNot Nothing Then
             Dim j As Integer
+            ' An empty view gives Nothing instead of an index error.
+            If mCurrentDataView.Count = 0 Then Return Nothing
             ' For an external data source CurrRecord is one-based over the whole view, so record 3
             ' is view row 2. Otherwise view row 0 is used.
             If mDataSourceExternal Then

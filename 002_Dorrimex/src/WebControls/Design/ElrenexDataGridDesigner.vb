@@ -29,6 +29,7 @@ Namespace WebControls.Design
 			MyBase.OnComponentChanged(sender, cce)
 			If Not (cce.Component Is Component) Then Return
 			Dim md As System.ComponentModel.MemberDescriptor = cce.Member
+			If md Is Nothing Then Return
 			If md.Name.Equals("ImageDir") Then
 				imageDir = CStr(cce.NewValue)
 			ElseIf md.Name.Equals("GridDisplayIndex") Then
