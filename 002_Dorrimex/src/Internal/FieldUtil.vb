@@ -63,11 +63,13 @@ Public Class FieldUtil
 			If obj Is Nothing Then Return ""
 			t = obj.GetType
 			'the index counts the public properties first, then the public fields
-			If Index < t.GetProperties().Length Then pi = t.GetProperties()(Index)
+			Dim pis As PropertyInfo() = t.GetProperties()
+			Dim fis As FieldInfo() = t.GetFields()
+			If Index < pis.Length Then pi = pis(Index)
 
 			If pi Is Nothing OrElse Not pi.CanRead Then
 				'find the field
-				If Index >= t.GetProperties().Length AndAlso Index - t.GetProperties().Length < t.GetFields().Length Then fi = t.GetFields()(Index - t.GetProperties().Length)
+				If Index >= pis.Length AndAlso Index - pis.Length < fis.Length Then fi = fis(Index - pis.Length)
 				If fi Is Nothing Then
 					Return "No such value " & Index
 				End If
