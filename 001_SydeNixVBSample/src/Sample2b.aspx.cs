@@ -10,13 +10,7 @@ namespace SydeNixVBSample
 {
 	public class Sample2b : System.Web.UI.Page
 	{
-		private Dorrimex.WebControls.ElrenexDataGrid _ElrenexDataGrid1;
-
-		protected virtual Dorrimex.WebControls.ElrenexDataGrid ElrenexDataGrid1
-		{
-			get { return _ElrenexDataGrid1; }
-			set { _ElrenexDataGrid1 = value; }
-		}
+		protected Dorrimex.WebControls.ElrenexDataGrid ElrenexDataGrid1;
 
 		/// <summary>
 		/// Runs on every request, postbacks included, so the connection, required field and lookups
