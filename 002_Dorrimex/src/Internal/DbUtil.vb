@@ -40,7 +40,6 @@ Public Class DbUtil
     ByRef SchemaTable As DataTable, ByVal MaxRows As Integer, ByRef isEOF As Boolean) As DataTable
 
         Dim count As Integer
-        Dim row As Integer
         Dim colcount As Integer
         Dim ReturnDataTable As DataTable
         Dim DCol As DataColumn
@@ -92,7 +91,6 @@ Public Class DbUtil
     ''' <param name="RecordsMaxLimit">Maximum Number of records to be returned in DataTable.</param>
     Public Shared Function ConvertReaderToDataTable(ByVal reader As IDataReader, ByVal RecordsMaxLimit As Integer) As DataTable
         Dim count As Integer
-        Dim row As Integer
         Dim colcount As Integer
         Dim ReturnDataTable As DataTable
         Dim DCol As DataColumn
@@ -133,8 +131,6 @@ Public Class DbUtil
     ''' </summary>
     ''' <param name="reader">IDataReader to get the "Current" record/row and also the schema information. This function does not free/close the DataReader.</param>
     Public Shared Function ConvertReaderCurrRowToDataTable(ByVal reader As IDataReader) As DataTable
-        Dim count As Integer
-        Dim row As Integer
         Dim colcount As Integer
         Dim ReturnDataTable As DataTable
         Dim DCol As DataColumn

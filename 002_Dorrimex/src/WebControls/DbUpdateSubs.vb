@@ -34,8 +34,7 @@ Namespace WebControls
         End Sub
 
         Public Sub Add(ByVal ColumnName As String, ByVal ColumnValue As String)
-            Dim DbUpdateField As DbUpdateFieldItem = New DbUpdateFieldItem(ColumnName, ColumnValue)
-            List.Add(DbUpdateField)
+            List.Add(New DbUpdateFieldItem(ColumnName, ColumnValue))
         End Sub
 
     End Class ' DbUpdateFieldsCollection
