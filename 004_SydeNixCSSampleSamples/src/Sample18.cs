@@ -35,7 +35,7 @@ namespace SydeNixCSSample.Samples {
 			this.ElrenexDataGrid1.GridColumns["ProductID"].FreeFormatCell = "<b style='color:green'>#ProductID#</b>";
 			this.ElrenexDataGrid1.GridColumns["ProductName"].FreeFormatCell = "<b style='color:green'>#ProductName#</b>";
 			// Form view columns are styled separately from grid columns, so the same field can
-			// look different in the edit form than in the list.
+			// look different in the form view than in the list.
 			this.ElrenexDataGrid1.FormViewColumns["ProductName"].FreeFormatCell = "<b style='color:red'>#ProductName#</b>";
 			this.ElrenexDataGrid1.FormViewColumns["ProductName"].Caption = "Product Name";
 			this.ElrenexDataGrid1.FormViewColumns["ProductName"].CellHtmlAttributes = "style='border:1px solid yellow'";

@@ -98,8 +98,8 @@ namespace SydeNixCSSample.Samples{
 
 			if (!Page.IsPostBack)
 			{
-				// The categories must be loaded before Filter2Value is seeded, otherwise the
-				// second selector would have no items to select from.
+				// The category links are added on the first request only; the selector keeps its
+				// items in its view state.
 				FillCategoriesLinkSelector();
 
 				Filter1Value = LinkSelector1.SelectedItem;

@@ -21,11 +21,11 @@ namespace SydeNixCSSample.Samples{
 
 		private void Page_Load(object sender, System.EventArgs e)
 		{
-			// The custom string is added only when the box has text, so an empty box leaves the
-			// grid's default label for records per page.
 			ElrenexDataGrid1.ConnectionString = System.Configuration.ConfigurationSettings.AppSettings["ConnectionString"];
 
 			//Adds a custom UI string taken from the text box
+			// The custom string is added only when the box has text, so an empty box leaves the
+			// grid's default label for records per page.
 			if (customText.Text.Length>0)
 				ElrenexDataGrid1.UICustomStrings.Add("RecordsPerPage",customText.Text);
 

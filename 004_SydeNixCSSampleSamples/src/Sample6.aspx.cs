@@ -21,7 +21,7 @@ namespace SydeNixCSSample.Samples{
 			//Datagrid's properties
 			ElrenexDataGrid1.ConnectionString = System.Configuration.ConfigurationSettings.AppSettings["ConnectionString"]; //Connect to the Northwind database
 			
-			// Column 16 is formatted in the browser: each space followed by one of these language
+			// Column 16 is formatted on the server: each space followed by one of these language
 			// names is wrapped in a yellow span that keeps the words on one line.
 			ElrenexDataGrid1.SetGridFormatCellFunction(16,"RegExpReplace, /(\\sEnglish|\\sFrench|\\sSpanish|\\sItalian|\\sJapanese|\\sGerman)/g,<nobr><span style=\"background-color:yellow\">$1</span></nobr>");
 		}

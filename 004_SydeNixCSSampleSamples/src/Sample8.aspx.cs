@@ -47,14 +47,14 @@ namespace SydeNixCSSample.Samples{
 		{
 			ElrenexDataGrid1.ConnectionString = System.Configuration.ConfigurationSettings.AppSettings["ConnectionString"]; //Connect to the Northwind database
 			ElrenexDataGrid1.SQL = "SELECT * FROM Products";
-			// The percent sign marks field names in the cell template below, for example
-			// %ProductId%, instead of the default # used in Sample9.
 			ElrenexDataGrid1.GridCellWidths = "100";
 			ElrenexDataGrid1.DisplayType = "grid";
 			ElrenexDataGrid1.DisplayNavBar = "top";
 			ElrenexDataGrid1.GridDisplayIndex = false;
 			ElrenexDataGrid1.GridFieldsShow = "2";
 			ElrenexDataGrid1.OrderByFields = "2";
+			// The percent sign marks field names in the cell template below, for example
+			// %ProductId%, instead of the default # used in Sample9.
 			ElrenexDataGrid1.GridFreeFormatCellDataFieldDelimiter = "%";
 			ElrenexDataGrid1.SetGridFreeFormatCellByCol(2,"<a class=\"AXDBTable\" href=\"#\" onclick=\"return(setLinkField('%ProductId%'))\">%ProductName%</a>");	
 		}

@@ -114,7 +114,7 @@ namespace SydeNixCSSample.Samples{
 			EditFieldItem ItemTmp = new EditFieldItem();
 			ItemTmp.ColumnName = "CustomerId";
 			// New orders default to the selected customer, whose column is hidden and read-only in
-			// the grid.
+			// the form.
 			ItemTmp.DefaultValue = CustomerId; 
 			ElrenexDataGrid2.SetEditField(ItemTmp);
 
