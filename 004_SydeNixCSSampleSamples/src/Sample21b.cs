@@ -126,10 +126,10 @@ namespace SydeNixCSSample.Samples {
 				myInsertCommand.Connection.Open();
 				// A failure anywhere in this block, including a result that cannot be parsed as an
 				// int, ends in the catch and marks the input as invalid.
-				int progId_title_id = int.Parse(myInsertCommand.ExecuteScalar().ToString()); // AutoNumber Update
+				int newTitleId = int.Parse(myInsertCommand.ExecuteScalar().ToString()); // AutoNumber Update
 				myInsertCommand.Connection.Close();
 				// The grid is reloaded showing only the inserted row.
-				SetDataSource(progId_title_id.ToString());
+				SetDataSource(newTitleId.ToString());
 			} catch {
 				this.isInputValid = false;
 			}

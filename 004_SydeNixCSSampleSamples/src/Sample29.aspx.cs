@@ -116,10 +116,10 @@ namespace SydeNixCSSample.Samples{
 			DataTable dt = new DataTable();
 			da.Fill(dt);
 
-			foreach(DataRow rse in dt.Rows)
+			foreach(DataRow row in dt.Rows)
 			{
-				LinkItem item = new LinkItem(rse["CategoryID"].ToString());
-				item.Text = rse["CategoryName"].ToString();
+				LinkItem item = new LinkItem(row["CategoryID"].ToString());
+				item.Text = row["CategoryName"].ToString();
 				LinkSelector2.LinkItems.Add(item);
 			}
 			// "All" is added after the category ids so it appears last; PreRender skips it because
