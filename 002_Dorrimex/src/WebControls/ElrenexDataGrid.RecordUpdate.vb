@@ -12,12 +12,6 @@ Namespace WebControls
         Inherits WebControl
         Implements IPostBackDataHandler, IPostBackEventHandler
 
-        'non-DataSource variables:
-
-        '--- Language:
-
-        '---------
-
         Private Function GetNewPKValue(ByVal strSql As String) As String
             On Error GoTo L0
             Dim oCmd As OleDbCommand
@@ -233,15 +227,14 @@ L0:
             '--- record will be loaded into the form.
 
 
-            Dim strRetVal As Boolean = True
+            Dim bRetVal As Boolean = True
 
             Dim dbSchema As DataTable
-            Dim oInsert As UpdateRecordEventArgs
+            Dim e As UpdateRecordEventArgs
 
-            ' The match on "UPDATE" is case-sensitive. Return Nothing from a Boolean function
-            ' yields False.
+            ' The match on "UPDATE" is case-sensitive.
             If InStr(1, mstrEditOptions, "UPDATE", CompareMethod.Binary) <= 0 Or Not (mbUpdate Or mbDelete) Then
-                Return Nothing
+                Return False
             End If
 
             '--- Get Primary Keys and Trim
@@ -270,10 +263,10 @@ L0:
                 ' Any text in the error buffer makes this False, including errors appended before
                 ' the delete ran.
                 If mstrError.ToString <> "" Then
-                    strRetVal = False
+                    bRetVal = False
                 End If
 
-                Return strRetVal
+                Return bRetVal
             End If
 
 
@@ -285,25 +278,25 @@ L0:
 
             '--- get PK Values using the request
             mvarCurrPKValuesRequest = ""
-            Dim iVal, value As String
+            Dim strPK, value As String
             For i = 0 To UBound(arrPK)
-                iVal = arrPK(i)
-                value = GetUpdateValue(iVal)
+                strPK = arrPK(i)
+                value = GetUpdateValue(strPK)
                 ' Both branches emit the same placeholder, so every key value is bound as a
                 ' parameter in pass 2 whatever its type.
-                If IsNumericOleDBType(GetDbSchemaProviderType(dbSchema, iVal)) Then
+                If IsNumericOleDBType(GetDbSchemaProviderType(dbSchema, strPK)) Then
                     '--- Number
                     If strWhere = "" Then
-                        strWhere = "([" & iVal & "]=?)"
+                        strWhere = "([" & strPK & "]=?)"
                     Else
-                        strWhere = strWhere & " AND ([" & iVal & "]=?)"
+                        strWhere = strWhere & " AND ([" & strPK & "]=?)"
                     End If
                 Else
                     '--- String
                     If strWhere = "" Then
-                        strWhere = "([" & iVal & "]=?)"
+                        strWhere = "([" & strPK & "]=?)"
                     Else
-                        strWhere = strWhere & " AND ([" & iVal & "]=?)"
+                        strWhere = strWhere & " AND ([" & strPK & "]=?)"
                     End If
                 End If
                 mvarCurrPKValuesRequest = mvarCurrPKValuesRequest & value & mstrEditPKValDelimiter
@@ -347,7 +340,7 @@ L0:
             End If
 
             '--------- Field list
-            Dim insi As String
+            Dim strCmdText As String
             Dim do_add As Boolean
             Dim bReadOnly As Boolean
             Dim valu As String
@@ -359,7 +352,7 @@ L0:
 
             If mbInsert Then
                 '--- Insert
-                insi = "INSERT INTO " & sTable & " ("
+                strCmdText = "INSERT INTO " & sTable & " ("
                 iNumFields = 0
 
                 iCount = 1
@@ -378,8 +371,8 @@ L0:
                                         GetDbSchemaIsReadOnly(dbSchema, sField) Or
                                         GetEditFieldIsReadOnly(sField)
                                     If Not do_add Or GetEditFieldIsHardCoded(sField) Then
-                                        If iNumFields > 0 Then insi = insi & ", "
-                                        insi = insi & "[" & sField & "]"
+                                        If iNumFields > 0 Then strCmdText = strCmdText & ", "
+                                        strCmdText = strCmdText & "[" & sField & "]"
                                         iNumFields += 1
                                     End If
                                 Else
@@ -387,8 +380,8 @@ L0:
                                     If LCase(Trim(arrNewPK(i))) = "autoincrement" Then
                                         Exit For
                                     ElseIf Trim(arrNewPK(i)) <> "" Then
-                                        If iNumFields > 0 Then insi = insi & ", "
-                                        insi = insi & "[" & sField & "]"
+                                        If iNumFields > 0 Then strCmdText = strCmdText & ", "
+                                        strCmdText = strCmdText & "[" & sField & "]"
                                         iNumFields += 1
                                         Exit For
                                     End If
@@ -407,8 +400,8 @@ L0:
                                 do_add = False
                             End If
                             If Not do_add Or GetEditFieldIsHardCoded(sField) Then
-                                If iNumFields > 0 Then insi = insi & ", "
-                                insi = insi & "[" & sField & "]"
+                                If iNumFields > 0 Then strCmdText = strCmdText & ", "
+                                strCmdText = strCmdText & "[" & sField & "]"
                                 iNumFields += 1
                             End If
                         End If
@@ -418,21 +411,21 @@ L0:
 
                 If mvarAxConnection.DatabaseEngine <> "MSSQL" And mvarAxConnection.DatabaseEngine <> "ACCESS" Then
                     '--- Remove [] characters
-                    insi = Replace(insi, "[", "")
-                    insi = Replace(insi, "]", "")
+                    strCmdText = Replace(strCmdText, "[", "")
+                    strCmdText = Replace(strCmdText, "]", "")
                 End If
 
                 '--- Add Values section
-                insi = insi & ") VALUES ("
+                strCmdText = strCmdText & ") VALUES ("
                 For iCount = 1 To iNumFields
-                    If iCount > 1 Then insi = insi & ", "
-                    insi = insi & "?"
+                    If iCount > 1 Then strCmdText = strCmdText & ", "
+                    strCmdText = strCmdText & "?"
                 Next
-                insi = insi & ")"
+                strCmdText = strCmdText & ")"
 
             Else
                 '--- Update
-                insi = "UPDATE " & sTable & " SET "
+                strCmdText = "UPDATE " & sTable & " SET "
                 iNumFields = 0
 
                 iCount = 1
@@ -450,8 +443,8 @@ L0:
                     End If
                     If (Not do_add Or GetEditFieldIsHardCoded(sField)) AndAlso
                         Not IsBinaryFieldOleDBType(GetDbSchemaProviderType(dbSchema, sField)) Then
-                        If iNumFields > 0 Then insi = insi & ", "
-                        insi = insi & "[" & sField & "]=?"
+                        If iNumFields > 0 Then strCmdText = strCmdText & ", "
+                        strCmdText = strCmdText & "[" & sField & "]=?"
                         iNumFields += 1
                     End If
                     iCount += 1
@@ -459,12 +452,12 @@ L0:
 
                 If mvarAxConnection.DatabaseEngine <> "MSSQL" And mvarAxConnection.DatabaseEngine <> "ACCESS" Then
                     '--- Remove [] characters
-                    insi = Replace(insi, "[", "")
-                    insi = Replace(insi, "]", "")
+                    strCmdText = Replace(strCmdText, "[", "")
+                    strCmdText = Replace(strCmdText, "]", "")
                 End If
 
                 '--- Add Where section
-                insi = insi & " WHERE " & strWhere
+                strCmdText = strCmdText & " WHERE " & strWhere
             End If
 
             ' With no writable column no command is built or run, and nothing is added to the
@@ -476,10 +469,10 @@ L0:
             oCmd = New OleDbCommand
             oCmd.CommandType = CommandType.Text
             oCmd.Connection = mvarAxConnection.Connection
-            oCmd.CommandText = insi
+            oCmd.CommandText = strCmdText
 
             '--- Handle Autonumber/Autoincrement PKs
-            Dim autoincrement As Boolean = False
+            Dim bGuidPK As Boolean = False
 
             '--- Debug:
             Dim dbg As String
@@ -532,10 +525,8 @@ L0:
                                         '--- Autoincrement
                                         do_add = False
 
-                                        Dim intOleDBType As OleDb.OleDbType
-                                        intOleDBType = GetDbSchemaProviderType(dbSchema, sField)
-                                        If intOleDBType = OleDb.OleDbType.Guid Then
-                                            autoincrement = True
+                                        If GetDbSchemaProviderType(dbSchema, sField) = OleDb.OleDbType.Guid Then
+                                            bGuidPK = True
                                         End If
                                         Exit For
                                     ElseIf Trim(arrNewPK(i)) <> "" Then
@@ -594,7 +585,7 @@ L0:
                     End If
                     If do_add Then
                         If Not AddCmdParameter(oCmd, sField, valu, dbSchema, dbg) Then
-                            strRetVal = False
+                            bRetVal = False
                         End If
                         ' Only pass-1 values are shown to the page, so the WHERE key values cannot
                         ' be changed through UpdateFields; binary columns have no parameter.
@@ -606,17 +597,17 @@ L0:
                 Next
             Next
 
-            If Not strRetVal Then
+            If Not bRetVal Then
                 ' A failed parameter bind stops here, before the before-events fire.
-                Return strRetVal
+                Return bRetVal
             End If
 
-            oInsert = New UpdateRecordEventArgs
-            oInsert.PrimaryKeyValues = mvarCurrPKValuesRequest
+            e = New UpdateRecordEventArgs
+            e.PrimaryKeyValues = mvarCurrPKValuesRequest
             If mbInsert Then
-                OnBeforeInsertRecord(oInsert)
+                OnBeforeInsertRecord(e)
             Else
-                OnBeforeUpdateRecord(oInsert)
+                OnBeforeUpdateRecord(e)
             End If
 
             ' A cancelled insert or update returns False without adding to the error buffer.
@@ -633,7 +624,7 @@ L0:
             ' back into the command after the event and before execution.
             For Each oUpdField In UpdateFields
                 If Not SetCmdParameterValue(oCmd, oUpdField.ColumnName, oUpdField.ColumnValue, dbSchema, dbg) Then
-                    strRetVal = False
+                    bRetVal = False
                 End If
             Next
 
@@ -646,11 +637,11 @@ L0:
                     ' key is not a Guid, the identity select is appended to the same batch and
                     ' ExecuteScalar returns the new key. The affected-row check is skipped on this
                     ' path.
-                    If mvarAxConnection.DatabaseEngine = "MSSQL" And LCase(Trim(mstrEditNewPKStatement)) = "autoincrement" And Not autoincrement Then
+                    If mvarAxConnection.DatabaseEngine = "MSSQL" And LCase(Trim(mstrEditNewPKStatement)) = "autoincrement" And Not bGuidPK Then
                         oCmd.CommandText = oCmd.CommandText & vbCrLf & "select @@IDENTITY"
 
                         mNewAutonumberPK = CStr(oCmd.ExecuteScalar())
-                        oInsert.PrimaryKeyValues = mNewAutonumberPK
+                        e.PrimaryKeyValues = mNewAutonumberPK
                     Else
                         '--- Execute Insert
                         iAffected = oCmd.ExecuteNonQuery
@@ -667,7 +658,7 @@ L0:
                                 ' PrimaryKeyValues keeps the posted values.
                                 c = New OleDbCommand("SELECT @@IDENTITY", mvarAxConnection.Connection)
                                 mNewAutonumberPK = CStr(c.ExecuteScalar)
-                                oInsert.PrimaryKeyValues = mNewAutonumberPK
+                                e.PrimaryKeyValues = mNewAutonumberPK
                             Catch
                             End Try
                         End If
@@ -692,15 +683,15 @@ L0:
                 End Try
             End If
             If mbInsert Then
-                OnAfterInsertRecord(oInsert)
+                OnAfterInsertRecord(e)
             Else
-                OnAfterUpdateRecord(oInsert)
+                OnAfterUpdateRecord(e)
             End If
-            Return strRetVal
+            Return bRetVal
 
 L0:
             If mbDisplayDebug Then
-                mstrError.Append("<br>Error in UpdateRecord." & "<br>" & "Command='" & insi & "'" & "<br>" & "<br>" & "Parameters:" & dbg)
+                mstrError.Append("<br>Error in UpdateRecord." & "<br>" & "Command='" & strCmdText & "'" & "<br>" & "<br>" & "Parameters:" & dbg)
             End If
 
             ' Any failed insert or update clears the stored PK values from the request. The
