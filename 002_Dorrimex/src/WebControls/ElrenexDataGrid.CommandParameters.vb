@@ -12,9 +12,6 @@ Namespace WebControls
     Partial Public Class ElrenexDataGrid
         Inherits System.Web.UI.WebControls.WebControl
 
-#Region " Property variables "
-#End Region
-
         Private Function AddCmdParameter(ByVal objUpdateCommand As System.Data.OleDb.OleDbCommand, ByVal strFieldName As String, ByVal strFieldValue As String, ByVal dtSchema As System.Data.DataTable, ByRef debugParamValues As String) As Boolean
             AddCmdParameter = True
             Dim iFieldType As OleDb.OleDbType
@@ -366,25 +363,25 @@ Namespace WebControls
         Private Function GetSqlPK(ByVal strSQL As String, ByVal UseDataValuesFromReader As Boolean, ByVal Reader As OleDb.OleDbDataReader, ByVal UseDataValuesFromDataView As Boolean) As String
             GetSqlPK = ""
             On Error GoTo GetSQLPK_Error
-            Dim arrPrimaryKies() As String
+            Dim arrPrimaryKeys() As String
             If mstrEditPrimaryKeys = "" Then
                 mstrError.Append("ElrenexDataGrid property EditPrimaryKeys must be set!<br>")
                 Exit Function
             End If
-            arrPrimaryKies = Split(mstrEditPrimaryKeys, ",")
+            arrPrimaryKeys = Split(mstrEditPrimaryKeys, ",")
             Dim i, FieldCount As Integer
             Dim IsNumericType As Boolean
             Dim IsDateType As Boolean
-            FieldCount = UBound(arrPrimaryKies) + 1
-            For i = 0 To UBound(arrPrimaryKies)
-                arrPrimaryKies(i) = Trim(arrPrimaryKies(i))
+            FieldCount = UBound(arrPrimaryKeys) + 1
+            For i = 0 To UBound(arrPrimaryKeys)
+                arrPrimaryKeys(i) = Trim(arrPrimaryKeys(i))
             Next i
             Dim strFieldName, strFieldValue As String
             Dim strSQLPK, strPKValues, strPKArr() As String
             Dim CurrSchemaFieldNumber As Integer
             strSQLPK = ""
-            For i = 0 To UBound(arrPrimaryKies)
-                strFieldName = arrPrimaryKies(i)
+            For i = 0 To UBound(arrPrimaryKeys)
+                strFieldName = arrPrimaryKeys(i)
                 'Get current value for primary key field
                 IsNumericType = True
                 For CurrSchemaFieldNumber = 0 To UBound(arrFormFieldName)

@@ -37,7 +37,7 @@ Namespace WebControls
             ' RECORDCOUNT
             If mvarRecordCount <= 0 Then
                 If Not (DataSource Is Nothing) And mDataSourceExternal Then
-                    mvarRecordCount = Math.Min(DirectCast(InnerDataSource(), ICollection).Count, mvarRecordsMaxLimit)
+                    mvarRecordCount = Math.Min(InnerDataSource().Count, mvarRecordsMaxLimit)
                 ElseIf Not mbIsStoredProcedure And (mvarSQL <> String.Empty) Then
                     mvarRecordCount = axUtil.SQLCountRecords(mvarAxConnection.Connection, mvarAxConnection.DatabaseEngine, mvarSQL, mvarCountSQL, DisplayDebug)
                 ElseIf mbIsStoredProcedure AndAlso mvarRecordCount = -1 Then
@@ -331,7 +331,7 @@ Namespace WebControls
                                     mRecordSetSQL = GetSqlPK(EngineSqlString, True, mReader, False)
                                 Else
                                     mRecordSetSQL = EditSQL
-                                    mbFormAdd = (mbFormAdd Or True)
+                                    mbFormAdd = True
                                 End If
                             End If
                             mReader.Close()
@@ -409,7 +409,6 @@ Namespace WebControls
         Private Sub RenderGridContainer(ByVal isEOF As Boolean, ByVal debugString As String)
             Dim s As String, toRow As Integer, js As String
             Dim strWidth As String = ""
-            Dim alterBar As String
             If Not Width.IsEmpty Then
                 strWidth = " width=""" & Width.ToString & """"
             End If
@@ -473,8 +472,7 @@ Namespace WebControls
             RenderOutput(GetStdHiddenFields())
 
             If IsBottomNavigationVisible() Then
-                alterBar = Replace(s, "class=""AXDBTableNavBarTop""", "class=""AXDBTableNavBar""")
-                RenderOutput(alterBar)
+                RenderOutput(Replace(s, "class=""AXDBTableNavBarTop""", "class=""AXDBTableNavBar"""))
             End If
 
             RenderGridRecordsPerPageSelectBottom()
@@ -529,8 +527,7 @@ Namespace WebControls
             RenderOutput(GetStdHiddenFields())
 
             If IsBottomNavigationVisible() Then
-                Dim alterBar As String = Replace(s, "class=""AXDBTableNavBarTop""", "class=""AXDBTableNavBar""")
-                RenderOutput(alterBar)
+                RenderOutput(Replace(s, "class=""AXDBTableNavBarTop""", "class=""AXDBTableNavBar"""))
             End If
 
             ' 4) RECORDS PER PAGE SELECTION IF ENABLED AND AT BOTTOM
