@@ -26,23 +26,6 @@ Namespace WebControls
         Implements IPostBackDataHandler
         Implements IPostBackEventHandler
 
-
-        ' holds last edits options (Add,Edit,Copy)
-
-        'list of primary keys for value of currently displayed record
-        'delimiter used for separating primary key values in edit primary keys
-        'length of the delimiter edit primary key values
-
-
-        ' holds last update message
-
-        'start form edit
-
-        ' apply formating from DG columns to form view
-
-        'end form edit
-
-
         Private Sub RenderFormView(ByRef rCount As Integer)
 
             Dim aPriKeys() As String
@@ -301,9 +284,8 @@ RenderFormViewError:
         End Function
         Private Sub RenderFormEditContainer()
             Dim strNavBar As String
-            Dim tmpNewNext As Integer = Nothing
-            Dim intRecCount As Integer = Nothing
-            Dim strBottomNavBar As String
+            Dim tmpNewNext As Integer
+            Dim intRecCount As Integer
 
 
             RenderOutput("<table class=""ElrenexDataGrid"" border=""0"" cellspacing=""0"" cellpadding=""0"">" & vbCrLf)
@@ -361,8 +343,7 @@ RenderFormViewError:
             If IsBottomNavigationVisible() Then
                 ' Only the CSS class changes, so the bottom bar shows the same links as the top
                 ' one.
-                strBottomNavBar = Replace(strNavBar, "class=""AXDBTableNavBarTop""", "class=""AXDBTableNavBar""")
-                RenderOutput(strBottomNavBar)
+                RenderOutput(Replace(strNavBar, "class=""AXDBTableNavBarTop""", "class=""AXDBTableNavBar"""))
             End If
 
             RenderFormRecordsPerPageSelectBottom()

@@ -42,22 +42,20 @@ Namespace WebControls
 		''' rCount returns the number of data rows written.
 		''' </summary>
 		Private Sub RenderDataGridRows(ByRef rCount As Integer)
-			Dim s, str_TRTags As String
+			Dim str_TRTags As String
 			Dim bFound As Boolean
 			' Any runtime error is appended to mstrError and execution resumes at the next
 			' statement. Output continues, possibly with missing tags, rather than the method
 			' aborting.
 			On Error GoTo err_
 
-			Dim RowI As Integer, ColI, CellCount As Integer
-			Dim sTagIDs, CellWidth, Width, COrderByFunc, sAlign As String
-			Dim tRow As DataRow
-			Dim rowStart, rowEnd As String
-			Dim vCaption, vField, vSpan, vSpanEnd, vTHTags, sFieldID, sOrderByClass, sHeadAttributes, sHighlightClass As String
+			Dim RowI As Integer, ColI As Integer
+			Dim sTagIDs, CellWidth, sWidth, COrderByFunc, sAlign As String
+			Dim rowStart As String
+			Dim vCaption, vField, vSpan, vSpanEnd, vTHTags, sCellText, sOrderByClass, sHeadAttributes, sHighlightClass As String
 			Dim VDirAlign, HAlign As String
-			Dim i As Integer, ii As Integer
+			Dim i As Integer
 			Dim newTableTag As String
-			Dim colCount As Integer
 			Dim vClassLink As String
 
 			vSpan = String.Empty
@@ -117,10 +115,10 @@ Namespace WebControls
 
 					CellWidth = mvarGridLinkIndexWidth
 					If CellWidth <> String.Empty Then
-						Width = CellWidth
+						sWidth = CellWidth
 						CellWidth = " width=""" & CellWidth & """"
 						If mvarScroll = ScrollType.Vertical Then
-							vSpan = "<span style=""width:" & Width & ";overflow:hidden"">"
+							vSpan = "<span style=""width:" & sWidth & ";overflow:hidden"">"
 							vSpanEnd = "</span>"
 						End If
 					End If
@@ -132,13 +130,13 @@ Namespace WebControls
 						vSpan = ""
 						vSpanEnd = ""
 						CellWidth = GridColumns(ColI).Width
-						Width = CellWidth
+						sWidth = CellWidth
 						If CellWidth <> String.Empty Then
 							CellWidth = " width=""" & CellWidth & """"
 						End If
 
 						If mvarScroll = ScrollType.Vertical Then
-							vSpan = "<span style=""width:" & Width & ";overflow:hidden"">"
+							vSpan = "<span style=""width:" & sWidth & ";overflow:hidden"">"
 							vSpanEnd = "</span>"
 						End If
 
@@ -160,7 +158,7 @@ Namespace WebControls
 							' The sort column is matched either by its number or by its name,
 							' ignoring case. Only the current sort column shows the direction
 							' icon, and it passes true only when it is currently ascending.
-							If CStr(mvarOrderByFields) = CStr(ColI) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Or (GridColumns(ColI).SortExpression <> "" And UCase(mvarOrderByFields) = UCase(GridColumns(ColI).SortExpression)) Then
+							If mvarOrderByFields = CStr(ColI) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Or (GridColumns(ColI).SortExpression <> "" And UCase(mvarOrderByFields) = UCase(GridColumns(ColI).SortExpression)) Then
 								If mvarOrderByDesc Then
 									COrderByFunc = COrderByFunc & "false)"
 								Else
@@ -175,7 +173,7 @@ Namespace WebControls
 							Else
 								vCaption = "&nbsp;<img border=""0"" src=""" & mvarImageDir & "orderasc.gif"">"
 							End If
-							If (CStr(mvarOrderByFields) = CStr(ColI)) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Or (GridColumns(ColI).SortExpression <> "" And UCase(mvarOrderByFields) = UCase(GridColumns(ColI).SortExpression)) Then
+							If (mvarOrderByFields = CStr(ColI)) Or (UCase(mvarOrderByFields) = UCase(GridColumns(ColI).ColumnName)) Or (GridColumns(ColI).SortExpression <> "" And UCase(mvarOrderByFields) = UCase(GridColumns(ColI).SortExpression)) Then
 								vField = vField & "<nobr>" & GridDisplayFieldName(ColI) & vCaption & "</nobr></a>"
 							Else
 								vField = vField & "<nobr>" & GridDisplayFieldName(ColI) & "</nobr></a>"
@@ -226,7 +224,6 @@ Namespace WebControls
 			End If
 
 			Dim sTRClass As String
-			Dim actualStartRow As Integer
 
 			' Rendering stops at the end of the view, after RecordsPerPage rows, or when the next
 			' record number would exceed RecordsMaxLimit. For example, CurrRecord 21 with a limit
@@ -242,7 +239,7 @@ Namespace WebControls
 					str_TRTags = Trim(ReplaceFieldValuesFromTag(Replace(mvarGridTRTag & " " & mvarGridTREvenTag, "  ", " "), mCurrentDataView.Item(RowI).Row))
 
 					If mvarRowRollOverEffect Then
-						If CStr(str_TRTags) <> "" Then
+						If str_TRTags <> "" Then
 							str_TRTags = str_TRTags & " "
 						End If
 						' onMouseOut restores the class written on the row's tr element,
@@ -254,7 +251,7 @@ Namespace WebControls
 					sTagIDs = Trim(ReplaceFieldValuesFromTag(Replace(mvarTDTags & " " & mvarGridTDTag & " " & mvarTDOddTags & " " & mvarGridTDOddTag, "  ", " "), mCurrentDataView.Item(RowI).Row))
 					str_TRTags = Trim(ReplaceFieldValuesFromTag(Replace(mvarGridTRTag & " " & mvarGridTROddTag, "  ", " "), mCurrentDataView.Item(RowI).Row))
 					If mvarRowRollOverEffect Then
-						If CStr(str_TRTags) <> "" Then
+						If str_TRTags <> "" Then
 							str_TRTags = str_TRTags & " "
 						End If
 						str_TRTags = str_TRTags & "onMouseOver=""this.className='" & sHighlightClass & "'"" onMouseOut=""this.className ='AXDBTableTRodd'"""
@@ -262,7 +259,7 @@ Namespace WebControls
 				End If
 
 				If mvarRowClickAction = "openform" Then
-					If CStr(str_TRTags) <> "" Then
+					If str_TRTags <> "" Then
 						str_TRTags = str_TRTags & " "
 					End If
 					' The record number passed to the script is CurrRecord + rCount - 1, which is
@@ -275,7 +272,7 @@ Namespace WebControls
 					End If
 					str_TRTags = str_TRTags & "onclick=""" & COrderByFunc & """"
 				ElseIf SelectRowClickEvent IsNot Nothing Then
-					If CStr(str_TRTags) <> "" Then
+					If str_TRTags <> "" Then
 						str_TRTags = str_TRTags & " "
 					End If
 					' A page that handles SelectRowClick gets rows that post the row's key values.
@@ -307,12 +304,12 @@ Namespace WebControls
 					CellWidth = mvarGridLinkIndexWidth
 
 					If CellWidth <> String.Empty Then
-						Width = CellWidth
+						sWidth = CellWidth
 						CellWidth = " width=""" & CellWidth & """"
 					End If
 
 					If mvarScroll = ScrollType.Vertical Then
-						vSpan = "<span style=""width:" & Width & ";overflow:hidden"">"
+						vSpan = "<span style=""width:" & sWidth & ";overflow:hidden"">"
 						vSpanEnd = "</span>"
 					End If
 
@@ -344,9 +341,9 @@ Namespace WebControls
 						' GridColumns(0) is the record number column. GridColumns(ColI) reads view
 						' column ColI - 1.
 						If IsDBNull(mCurrentDataView(RowI)(ColI - 1)) Then
-							sFieldID = ""
+							sCellText = ""
 						Else
-							sFieldID = mCurrentDataView(RowI)(ColI - 1).ToString()
+							sCellText = mCurrentDataView(RowI)(ColI - 1).ToString()
 						End If
 
 						bFound = False
@@ -357,20 +354,20 @@ Namespace WebControls
 						' always holds the immediately preceding row's value.
 						i = GridSupressDupField(GridColumns(ColI).ColumnName, ColI)
 						If i > 0 Then
-							If UCase(marrPrevSupValue(i - 1)) = UCase(sFieldID) Then
+							If UCase(marrPrevSupValue(i - 1)) = UCase(sCellText) Then
 								bFound = True
 							End If
-							marrPrevSupValue(i - 1) = sFieldID
+							marrPrevSupValue(i - 1) = sCellText
 						End If
 
 						CellWidth = GridColumns(ColI).Width
-						Width = CellWidth
+						sWidth = CellWidth
 						If CellWidth <> String.Empty Then
 							CellWidth = " width=""" & CellWidth & """"
 						End If
 
 						If mvarScroll = ScrollType.Vertical Then
-							vSpan = "<span style=""width:" & Width & ";overflow:hidden"">"
+							vSpan = "<span style=""width:" & sWidth & ";overflow:hidden"">"
 							vSpanEnd = "</span>"
 							If Not GridColumns(ColI).Wrap Then
 								vSpan = vSpan & "<nobr>"
@@ -381,7 +378,7 @@ Namespace WebControls
 							vSpanEnd = ""
 						End If
 
-						sFieldID = ""
+						sCellText = ""
 						If bFound Then
 							RenderOutput(starttd & " class=""AXDBTableTD" & sTRClass & """" & sAlign & sTagIDs & CellWidth & ">" & vSpan & "&nbsp;" & vSpanEnd & "</td>" & vbCrLf)
 						Else
@@ -397,11 +394,11 @@ Namespace WebControls
 								RenderOutput(starttd & " class=""AXDBTableTD" & sTRClass & """" & sAlign & sTagIDs & wrap & HAlign & CellWidth & ">")
 							End If
 							If GridFreeCellExists(ColI) Then
-								sFieldID = GetFreeCellString(mCurrentDataView(RowI).Row, ColI)
+								sCellText = GetFreeCellString(mCurrentDataView(RowI).Row, ColI)
 							ElseIf GridFormatCellExists(ColI) Then
-								sFieldID = GetFormatCellString(GetStdDbFieldStringRaw(mCurrentDataView(RowI).Row, ColI - 1, GridColumns(ColI)), GridColumns(ColI).FormatCellFunction)
+								sCellText = GetFormatCellString(GetStdDbFieldStringRaw(mCurrentDataView(RowI).Row, ColI - 1, GridColumns(ColI)), GridColumns(ColI).FormatCellFunction)
 							Else
-								sFieldID = GetStdDbFieldString(mCurrentDataView(RowI).Row, ColI - 1, GridColumns(ColI))
+								sCellText = GetStdDbFieldString(mCurrentDataView(RowI).Row, ColI - 1, GridColumns(ColI))
 								If mvarGridLinkIndex = ColI Then
 									COrderByFunc = "__axpformopen(this, '" & mvarTag & "','" & EncodeScriptArg(mvarOrderByFields) & "','" & EncodeScriptArg(GetPKUrlString(mCurrentDataView.Item(RowI).Row)) & "','" & CurrRecord + rCount - 1 & "',"
 									If mvarOrderByDesc Then
@@ -409,10 +406,10 @@ Namespace WebControls
 									Else
 										COrderByFunc = COrderByFunc & "false)"
 									End If
-									sFieldID = "<a" & vClassLink & " href=""#"" onclick=""return " & COrderByFunc & """>" & sFieldID & "</a>"
+									sCellText = "<a" & vClassLink & " href=""#"" onclick=""return " & COrderByFunc & """>" & sCellText & "</a>"
 								End If
 							End If
-							RenderOutput(vSpan & sFieldID & vSpanEnd & "</td>" & vbCrLf)
+							RenderOutput(vSpan & sCellText & vSpanEnd & "</td>" & vbCrLf)
 						End If
 					End If
 				Next
