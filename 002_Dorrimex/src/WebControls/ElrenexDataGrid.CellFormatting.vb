@@ -23,9 +23,9 @@ Namespace WebControls
             Dim strParameters() As String
             Dim strExpressionToInvoke As String
             Dim newValue As String
-            Dim intLastQuote As Integer
+            Dim intClosingSlash As Integer
             Dim x As Integer
-            Dim intActiveCellColumn As Integer
+            Dim intArgCount As Integer
             Dim value As Object
 
             ' A missing definition returns the field value exactly as given, not "&nbsp;" and
@@ -39,14 +39,14 @@ Namespace WebControls
                 strParameters = Split(formatDefinition, mstrCellColumnDelimiter)
                 ' This is the number of arguments after the function name, so "ROUND<delimiter>2"
                 ' gives 1. Each function accepts only the counts its Select lists.
-                intActiveCellColumn = UBound(strParameters)
+                intArgCount = UBound(strParameters)
                 strExpressionToInvoke = UCase(Trim(strParameters(0)))
                 Select Case strExpressionToInvoke
                     ' REGEXPREPLACE is left untrimmed because it reparses formatDefinition itself
                     ' instead of using the split parameters.
                     Case "REGEXPREPLACE"
                     Case Else
-                        For x = 0 To intActiveCellColumn
+                        For x = 0 To intArgCount
                             ' Trimming means no argument can begin or end with a space; a REPLACE
                             ' meant to find a single space ends up searching for an empty string.
                             strParameters(x) = Trim(strParameters(x))
@@ -80,7 +80,7 @@ Namespace WebControls
                         On Error GoTo 0
                         ' Only a single pattern argument is used; any other count formats with an
                         ' empty pattern.
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = CStr(Format(value, strParameters(1)))
                             Case Else
@@ -98,7 +98,7 @@ Namespace WebControls
                         ' are TriState values given as integers (-1 true, 0 false, -2 default) for
                         ' leading digit, parentheses on negatives and digit grouping. Any other
                         ' count, including five or more, uses the defaults for all of them.
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = CStr(FormatCurrency(fieldValue, CInt(strParameters(1)), _
                                    TriState.UseDefault, TriState.UseDefault, TriState.UseDefault))
@@ -122,7 +122,7 @@ Namespace WebControls
 
                     Case "FORMATNUMBER"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = CStr(FormatNumber(fieldValue, CInt(strParameters(1)), _
                                    TriState.UseDefault, TriState.UseDefault, TriState.UseDefault))
@@ -146,7 +146,7 @@ Namespace WebControls
 
                     Case "FORMATPERCENT"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = CStr(FormatPercent(fieldValue, CInt(strParameters(1)), _
                                    TriState.UseDefault, TriState.UseDefault, TriState.UseDefault))
@@ -170,7 +170,7 @@ Namespace WebControls
 
                     Case "FORMATDATETIME"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 ' The argument is a numeric DateFormat: 0 general, 1 long date, 2
                                 ' short date, 3 long time, 4 short time.
@@ -185,7 +185,7 @@ Namespace WebControls
 
                     Case "DATEADD"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 2
                                 newValue = CStr(DateAdd(strParameters(1), CDbl(strParameters(2)), _
                                    CDate(fieldValue)))
@@ -199,7 +199,7 @@ Namespace WebControls
 
                     Case "DATEPART"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = CStr(DatePart(strParameters(1), CDate(fieldValue)))
                             Case Else
@@ -212,7 +212,7 @@ Namespace WebControls
 
                     Case "REPLACE"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 2
                                 newValue = Replace(fieldValue, strParameters(1), strParameters(2))
                             Case 3
@@ -228,7 +228,7 @@ Namespace WebControls
 
                     Case "LEFT"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = Left(fieldValue, CInt(strParameters(1)))
                             Case Else
@@ -242,7 +242,7 @@ Namespace WebControls
 
                     Case "RIGHT"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = Right(fieldValue, CInt(strParameters(1)))
                             Case Else
@@ -256,7 +256,7 @@ Namespace WebControls
 
                     Case "MID"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 newValue = Mid(fieldValue, CInt(strParameters(1)))
                             Case 2
@@ -292,7 +292,7 @@ Namespace WebControls
 
                     Case "ROUND"
                         On Error Resume Next
-                        Select Case intActiveCellColumn
+                        Select Case intArgCount
                             Case 1
                                 ' Math.Round rounds halves to the even neighbour: 2.5 gives 2 and
                                 ' 3.5 gives 4.
@@ -337,25 +337,25 @@ Namespace WebControls
                         regexopt = ""
                         If x Then
                             bFound = False
-                            intLastQuote = x
-                            While Not bFound And intLastQuote > 0
-                                intLastQuote = InStr(intLastQuote + 1, formatDefinition, "/")
-                                If intLastQuote > 0 Then
-                                    ' intLastQuote is always greater than x, which is at least 1,
+                            intClosingSlash = x
+                            While Not bFound And intClosingSlash > 0
+                                intClosingSlash = InStr(intClosingSlash + 1, formatDefinition, "/")
+                                If intClosingSlash > 0 Then
+                                    ' intClosingSlash is always greater than x, which is at least 1,
                                     ' so reading the character before it stays inside the string.
-                                    If Mid(formatDefinition, intLastQuote - 1, 1) <> "\" Then
+                                    If Mid(formatDefinition, intClosingSlash - 1, 1) <> "\" Then
                                         bFound = True
                                     End If
                                 End If
                             End While
                             If bFound Then
-                                intFirstComma = InStr(intLastQuote + 1, formatDefinition, ",")
+                                intFirstComma = InStr(intClosingSlash + 1, formatDefinition, ",")
                                 If intFirstComma Then
-                                    rgxexpr = Trim(Mid(formatDefinition, x + 1, intLastQuote - x - 1))
+                                    rgxexpr = Trim(Mid(formatDefinition, x + 1, intClosingSlash - x - 1))
                                     ' The replacement goes through Regex.Replace, so $1 and
                                     ' ${name} substitutions are honoured.
                                     replstr = Mid(formatDefinition, intFirstComma + 1)
-                                    regexopt = Trim(Mid(formatDefinition, intLastQuote + 1, intFirstComma - intLastQuote - 1))
+                                    regexopt = Trim(Mid(formatDefinition, intClosingSlash + 1, intFirstComma - intClosingSlash - 1))
                                     objRegex = New System.Text.RegularExpressions.Regex(rgxexpr, RegexOptions.IgnoreCase Or RegexOptions.Multiline)
                                     ' Only a lowercase "g" counts (binary compare), and it means
                                     ' replace every match; otherwise only the first match is

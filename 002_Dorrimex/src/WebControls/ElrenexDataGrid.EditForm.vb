@@ -8,8 +8,6 @@ Namespace WebControls
     Partial Public Class ElrenexDataGrid
         Inherits WebControl
 
-        'Language strings array indexes
-
         Private Sub RenderEditForm(ByVal reader As OleDb.OleDbDataReader, ByRef rCount As Integer)
 
             Dim dtSchema As DataTable
@@ -21,11 +19,11 @@ Namespace WebControls
             Dim sFieldName As String
             Dim sHeaderCellWidth As String
             Dim sCellWidth As String
-            Dim sCofirmDelete As String
+            Dim sConfirmDelete As String
 
             Dim sTDTags As String
 
-            Dim mbFieldIsVisible As Boolean
+            Dim bFieldIsVisible As Boolean
 
             dtSchema = reader.GetSchemaTable
             On Error GoTo errH
@@ -120,13 +118,13 @@ Namespace WebControls
 
                 If InStr(1, mstrEditOptions, "DELETE") > 0 And Not (mvarDeleteSQL = "") Then
                     If Not (mstrEditConfirmDeleteString = "") Then
-                        sCofirmDelete = "return confirm('" & mstrEditConfirmDeleteString & "');"
+                        sConfirmDelete = "return confirm('" & mstrEditConfirmDeleteString & "');"
                         RenderOutput("&nbsp;<input class=""ElrenexDbInputBtn"" type=""submit"" " + _
-                                     "onclick=""if (__axpsetformElValue(this,'" & mvarTag & "','FormEdit', '')) " & sCofirmDelete & """" + _
+                                     "onclick=""if (__axpsetformElValue(this,'" & mvarTag & "','FormEdit', '')) " & sConfirmDelete & """" + _
                                        " name=""Dorrimex" & mvarTag & "FormDelete"" " + _
                                        "value=""" & mvarLangBtnStrings(LB_DELETE) & """>" + vbNewLine)
                     Else
-                        sCofirmDelete = ""
+                        sConfirmDelete = ""
                         RenderOutput("&nbsp;<input class=""ElrenexDbInputBtn"" type=""submit"" " + _
                                      "onclick=""return (__axpsetformElValue(this,'" & mvarTag & "','FormEdit', ''))""" + _
                                        " name=""Dorrimex" & mvarTag & "FormDelete"" " + _
@@ -171,10 +169,10 @@ Namespace WebControls
                 'If True is returned by FormDisplayField, GetEditFieldIsVisible
                 'determines if it is a visible field
 
-                mbFieldIsVisible = FormDisplayField(sFieldName, i)
-                If mbFieldIsVisible Then mbFieldIsVisible = GetEditFieldIsVisible(sFieldName)
+                bFieldIsVisible = FormDisplayField(sFieldName, i)
+                If bFieldIsVisible Then bFieldIsVisible = GetEditFieldIsVisible(sFieldName)
 
-                If mbFieldIsVisible Then
+                If bFieldIsVisible Then
                     RenderOutput("<tr class=""" & sCSSClassName & """>" + vbNewLine)
 
                     If mvarDisplayHeader Then
@@ -225,7 +223,7 @@ errH:
             Dim sFld As String
             Dim objdefault As Object
             Dim objUpdateValue As Object
-            Dim sCalendarButtonStatus As String = ""
+            Dim sDisabled As String = ""
 
             On Error GoTo errH
             Dim iCol As Integer
@@ -264,7 +262,7 @@ errH:
                              Or (Not (mbFormAdd Or mbFormCopy) And IsPKField(sFld) And Not IsPrimaryKeysUpdateable)))
 
             If bReadOnly And Not GetEditFieldDisabled(sFld) = TriState.False Then
-                sCalendarButtonStatus = " disabled"
+                sDisabled = " disabled"
             End If
 
 
@@ -315,7 +313,7 @@ errH:
                 If bMultiLine Then
 
                     If bReadOnly Then
-                        sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sCalendarButtonStatus & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
+                        sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sDisabled & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
                     Else
                         sFieldValue = "<nobr>" & oRE.GetHtmlRenderString("elrenexEditor" & [Tag] & "_" & sFieldName) & "&nbsp;</nobr>" + vbNewLine + _
                            "<textarea wrap style=""display:none"" " & sNameAndId & ">" & sFieldContent & "</textarea>"
@@ -332,7 +330,7 @@ errH:
                         sRows = sPopup
                     End If
                     If bReadOnly Then
-                        sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sCalendarButtonStatus & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
+                        sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sDisabled & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
                     Else
                         sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " class=""ElrenexDbTextArea""" & sNameAndId & ">" & sFieldContent & "</textarea>" + vbNewLine
                     End If
@@ -346,7 +344,7 @@ errH:
                         '*** Bit Fields ***
 
                         If bReadOnly Then
-                            sFieldValue = "<input readonly" & sCalendarButtonStatus & " type=""checkbox"" class=""ElrenexDbCheckBox""" & sNameAndId_RO
+                            sFieldValue = "<input readonly" & sDisabled & " type=""checkbox"" class=""ElrenexDbCheckBox""" & sNameAndId_RO
                         Else
                             sFieldValue = "<input type=""checkbox"" class=""ElrenexDbCheckBox""" & sNameAndId
                         End If
@@ -432,7 +430,7 @@ errH:
                             End If
 
                             If bReadOnly Then
-                                sFieldValue = "<input readonly" & sCalendarButtonStatus & " class=""ElrenexDbInput"" size=" & sCols & " maxlength=" & sCols & " type=""text""" & sNameAndId_RO & " value=""" & sFieldContent & """>"
+                                sFieldValue = "<input readonly" & sDisabled & " class=""ElrenexDbInput"" size=" & sCols & " maxlength=" & sCols & " type=""text""" & sNameAndId_RO & " value=""" & sFieldContent & """>"
                             Else
                                 sFieldValue = "<input class=""ElrenexDbInput"" size=" & sCols & " maxlength=" & sCols & " type=""text""" & sNameAndId & " value=""" & sFieldContent & """>"
                             End If
@@ -497,7 +495,7 @@ errH:
                             End If
                             If bMultiLine Then
                                 If bReadOnly Then
-                                    sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sCalendarButtonStatus & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
+                                    sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sDisabled & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
                                 Else
                                     sFieldValue = "<nobr>" & oRE.GetHtmlRenderString("elrenexEditor" & [Tag] & "_" & sFieldName) & "&nbsp;</nobr>" + vbNewLine + _
                                        "<textarea wrap style=""display:none"" " & sNameAndId & ">" & sFieldContent & "</textarea>"
@@ -542,13 +540,13 @@ errH:
                                         sRows = sPopup
                                     End If
                                     If bReadOnly Then
-                                        sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sCalendarButtonStatus & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
+                                        sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " readonly" & sDisabled & " class=""ElrenexDbTextArea""" & sNameAndId_RO & ">" & sFieldContent & "</textarea>" + vbNewLine
                                     Else
                                         sFieldValue = "<textarea cols=" & sCols & " rows=" & sRows & " class=""ElrenexDbTextArea""" & sNameAndId & ">" & sFieldContent & "</textarea>" + vbNewLine
                                     End If
                                 Else
                                     If bReadOnly Then
-                                        sFieldValue = "<input readonly" & sCalendarButtonStatus & " class=""ElrenexDbInput"" size=" & CStr(iBuff) & " type=""text""" & sNameAndId_RO & " value=""" & sFieldContent & """ maxlength=""" & sSize & """>"
+                                        sFieldValue = "<input readonly" & sDisabled & " class=""ElrenexDbInput"" size=" & CStr(iBuff) & " type=""text""" & sNameAndId_RO & " value=""" & sFieldContent & """ maxlength=""" & sSize & """>"
                                     Else
                                         sFieldValue = "<input class=""ElrenexDbInput"" size=" & CStr(iBuff) & " type=""text""" & sNameAndId & " value=""" & sFieldContent & """ maxlength=""" & sSize & """>"
                                     End If
@@ -580,7 +578,7 @@ errH:
             If IsPKField(sFld) Then
 
                 If mbShowPostedFieldValues And Not (mbFormAdd Or mbFormCopy) Then
-                    sFieldContent = HttpUtility.HtmlEncode(CStr(GetPrevValue(sFld)))
+                    sFieldContent = HttpUtility.HtmlEncode(GetPrevValue(sFld))
                     sFieldValue = sFieldValue & vbNewLine + _
                               "<input type=""hidden"" name=""" & sFieldNamePrev & """ value=""" & sFieldContent & """>"
                 Else

@@ -18,9 +18,6 @@ Namespace WebControls
 		Implements System.Web.UI.IPostBackDataHandler
 		Implements System.Web.UI.IPostBackEventHandler
 
-#Region "Member Variables"
-#End Region
-
 		Private Function GetEditFieldColumns(ByVal ColumnName As String) As String
 			Dim ref As EditFieldItem
 
@@ -154,7 +151,7 @@ Namespace WebControls
 		Private Function GetLookupSelectHtml(ByVal ColumnName As String, ByVal sFormFieldName As String, ByVal sROFormFieldName As String, ByVal sFieldValue As String, ByVal isReadonly As Boolean) As String
 			If IsNothing(Me.LookupDataSet.Tables(ColumnName)) Then Return String.Empty
 
-			On Error GoTo err_Renamed
+			On Error GoTo errH
 
 			Dim sbHTML As New StringBuilder(String.Empty, 1000)
 			Dim ds As DataTable
@@ -192,7 +189,7 @@ Namespace WebControls
 			sbHTML.Append("</select>" & vbCrLf)
 			Return sbHTML.ToString()
 
-err_Renamed:
+errH:
 			If Me.mbDisplayDebug Then
 				mstrError.Append(Err.Description & ". lookup tablename=" & sFormFieldName & " (in GetLookupSelectHtml)<br>")
 			Else
@@ -203,7 +200,7 @@ err_Renamed:
 		End Function
 
 		Private Sub WriteExcelTable()
-			On Error GoTo err_Renamed
+			On Error GoTo errH
 
 			Dim dr As OleDbDataReader
 			Dim cmd As OleDbCommand
@@ -249,15 +246,13 @@ err_Renamed:
 			RenderOutput("</table>")
 
 			Exit Sub
-err_Renamed:
+errH:
 			mstrError.Append(Err.Description & " in WriteExcelTable<br>")
 		End Sub
 
 		Private Sub MakeExcelOutput()
 			Dim strClass As String
-			Dim Value As String
 			Dim intRow As Integer
-			Dim intCol As Integer
 			Dim strColName As String
 			Dim strCellTextValue As String
 
@@ -583,18 +578,18 @@ err_Renamed:
 				'using DB schema for each result column, check if it is a lookup column: 
 				Dim ColumnName As String
 				Dim LookupInfo As String
-				Dim llookupInfoNode() As String
+				Dim arrLookupInfo() As String
 				For Each myDataRow As DataRow In dtSchema.Rows
 					ColumnName = myDataRow("ColumnName")
 					LookupInfo = Me.EditLookupAsString(ColumnName)
 					If LookupInfo <> "" Then
 						Dim da As New OleDbDataAdapter
 						Dim cmd As New OleDbCommand
-						llookupInfoNode = Split(LookupInfo, ",")
+						arrLookupInfo = Split(LookupInfo, ",")
 
-						Dim qry As String = "SELECT " & llookupInfoNode(2) & "," & llookupInfoNode(3) & " FROM " & llookupInfoNode(1)
-						If llookupInfoNode(4) <> "" Then
-							qry = qry & " ORDER BY " & llookupInfoNode(4)
+						Dim qry As String = "SELECT " & arrLookupInfo(2) & "," & arrLookupInfo(3) & " FROM " & arrLookupInfo(1)
+						If arrLookupInfo(4) <> "" Then
+							qry = qry & " ORDER BY " & arrLookupInfo(4)
 						End If
 						cmd.CommandType = CommandType.Text
 						cmd.Connection = mvarAxConnection.Connection
@@ -605,7 +600,7 @@ err_Renamed:
 						da.Dispose()
 						cmd.Dispose()
 
-						If llookupInfoNode(5) = "1" Then 'add empty row option
+						If arrLookupInfo(5) = "1" Then 'add empty row option
 							Dim newR As DataRow = Me.LookupDataSet.Tables(ColumnName).NewRow
 							Me.LookupDataSet.Tables(ColumnName).Rows.InsertAt(newR, 0)
 						End If
@@ -624,10 +619,8 @@ err_Renamed:
 
 			RenderOutput("<select onchange=""__axpsubmit(this)"" class=""AXDBTableRecPerPage"" name=""Dorrimex" & mvarTag & "maxrecords"">" & vbCrLf)
 
-			With Me
-				If Trim(mstrRecordsPerPageOptions) = "" Then mstrRecordsPerPageOptions = "5,10,20,30,40,50,100,200"
-				strOpt = Split(mstrRecordsPerPageOptions, ",")
-			End With
+			If Trim(mstrRecordsPerPageOptions) = "" Then mstrRecordsPerPageOptions = "5,10,20,30,40,50,100,200"
+			strOpt = Split(mstrRecordsPerPageOptions, ",")
 
 			For i = 0 To UBound(strOpt)
 				If mvarRecordsPerPage = CInt(strOpt(i)) Then

@@ -12,7 +12,6 @@ Imports System.Data
 Imports System.Security.Permissions
 Imports System.Xml
 Imports Dorrimex.Internal
-Imports Dorrimex.Types.Desktop
 
 Namespace WebControls
 Partial Public Class ElrenexDataGrid
@@ -408,7 +407,7 @@ ErrorTrap:
                               ByRef Index As Integer) As String
     'remember to efficiently compute string only once at a time.
     Dim strOutput As String = GetStdDbFieldStringRaw(reader, Index)
-    Dim strFormatter As String = GridColumns(CInt(Index)).FormatCellFunction
+    Dim strFormatter As String = GridColumns(Index).FormatCellFunction
     Return GetFormatCellString(strOutput, strFormatter)
   End Function
 #End Region
