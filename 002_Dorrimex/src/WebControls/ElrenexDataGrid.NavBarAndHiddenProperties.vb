@@ -95,7 +95,7 @@ Partial Public Class ElrenexDataGrid
             Else
                     ' Concatenation turns the date into text using the current thread culture, so
                     ' the output format follows that culture.
-                    strTmp = strTmp & CDate(reader.GetDateTime(index))
+                    strTmp = strTmp & reader.GetDateTime(index)
             End If
 
             ' Binary columns never show content, whether null or not.
@@ -154,13 +154,13 @@ ErrorHandler:
         End If
     End If
 
-        Dim Current As String
+        Dim navBarClass As String
     s = "" ' html s
 
-    Current = " class=""AXDBTableNavBar" & Pos & """"
-        s = s & "<tr><th nowrap align=""left""" & Current & " colspan=" & colspan & ">" & vbCrLf _
+    navBarClass = " class=""AXDBTableNavBar" & Pos & """"
+        s = s & "<tr><th nowrap align=""left""" & navBarClass & " colspan=" & colspan & ">" & vbCrLf _
             & "<table width=""100%"" cellpadding=""0"" cellspacing=""0""> " _
-            & "<tr><td width=""1%""" & Current & " nowrap align=""left""> " & vbCrLf
+            & "<tr><td width=""1%""" & navBarClass & " nowrap align=""left""> " & vbCrLf
 
         If mvarDisplayNavBarFirstLastBtn Then
             ' True only for a form showing one record at a time. Not binds looser than =, so the
@@ -234,7 +234,7 @@ ErrorHandler:
             If Trim(UCase(mvarDisplayNavBarTextOptions)) = "BOTH" Or _
                             Trim(UCase(mvarDisplayNavBarTextOptions)) = "RECORDS" Or _
                                 (Trim(UCase(mvarDisplayNavBarTextOptions)) = "PAGES" And (mDisplayAsForm And Not (Not InStr(UCase(mvarDisplayType), "FORM") = 0 And mvarRecordsPerPage > 1))) Then
-                s = s & "<td width=""1%""" & Current & " nowrap align=""left""> " & vbCrLf
+                s = s & "<td width=""1%""" & navBarClass & " nowrap align=""left""> " & vbCrLf
                 ' A single row reads "Record 5", and a range reads "Record (1..10)".
                 If nFromRow = mvarToRow Then
                     s = s & "&nbsp;" & mvarLangStrings(L_RECORD) & " " & nFromRow & " "
@@ -251,20 +251,19 @@ ErrorHandler:
         ' The list link appears only for display types without FORM. It shows either for
         ' one-record display or for a DEFAULT type at one record per page.
         If InStr(UCase(mvarDisplayType), "FORM") = 0 And (mbFormOneDisplay Or (mvarRecordsPerPage = 1 And Not (InStr(UCase(mvarDisplayType), "DEFAULT") = 0))) Then
-            s = s & "<td width=""1%""" & Current & " nowrap align=""left""> " & vbCrLf
+            s = s & "<td width=""1%""" & navBarClass & " nowrap align=""left""> " & vbCrLf
 
             s = s & "&nbsp;&nbsp;"
 
-            Dim nCurrPage As Integer
             Dim nFromRec As Integer
-            Dim nLastPage As Integer
+            Dim nCurrPage As Integer
 
             ' Finds the page that holds CurrRecord and that page's first record. CurrRecord 23 at
             ' 10 per page gives page 3, which starts at record 21. mvarRecordsPerPage must not be
             ' zero here or in the page count, because \ and Mod throw on zero and this function
             ' has no error handler.
-            nLastPage = (CurrRecord - 1) \ mvarRecordsPerPage + 1
-            nFromRec = (nLastPage - 1) * mvarRecordsPerPage + 1
+            nCurrPage = (CurrRecord - 1) \ mvarRecordsPerPage + 1
+            nFromRec = (nCurrPage - 1) * mvarRecordsPerPage + 1
 
             ' Get the Order by callstatement
             Dim orderbystring As String = "__axpgridview(this, '" & mvarTag & "','" & mvarOrderByFields & "','" & nFromRec.ToString & "',"
@@ -284,14 +283,14 @@ ErrorHandler:
         End If
 
         If mbDisplayExcelIcon Then
-            s = s & "<td width=""1%""" & Current & " nowrap align=""left""> " & vbCrLf
+            s = s & "<td width=""1%""" & navBarClass & " nowrap align=""left""> " & vbCrLf
             s = s & "&nbsp;<input title=""Excel export"" type=""image"" name=""Dorrimex" & mvarTag & "ToExcel"" border=0 src=""" & mvarImageDir & "excel.gif"">"
             s = s & "</td>" & vbCrLf
         End If
 
         s = s & "</td>" & vbCrLf
 
-        s = s & "<td width=""99%""" & Current & " nowrap align=""right""> " & vbCrLf
+        s = s & "<td width=""99%""" & navBarClass & " nowrap align=""right""> " & vbCrLf
 
         If Trim(UCase(mvarDisplayNavBarTextOptions)) = "BOTH" Or Trim(UCase(mvarDisplayNavBarTextOptions)) = "PAGES" Then
             If mvarRecordCount <> -1 Then
