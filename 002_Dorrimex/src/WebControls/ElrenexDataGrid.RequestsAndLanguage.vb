@@ -7,10 +7,7 @@ Imports System.Data.SqlClient
 Imports System.Data.Common
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports Dorrimex.ConnectionHelper
-Imports Dorrimex.DBNet
 Imports Dorrimex.Internal
-Imports Dorrimex.Outlook
 
 Namespace WebControls
 Partial Public Class ElrenexDataGrid
@@ -135,15 +132,14 @@ Partial Public Class ElrenexDataGrid
         Dim info As ControlInfo
         Dim arrControls As ControlInfo() = ControlUtil.TraverseControls(Me.Page, GetType(ElrenexDataGrid))
 
-        Dim i As Integer = 0, NewTag As Integer
+        Dim i As Integer = 0
         For Each info In arrControls
             If Not info.Control Is Nothing Then
                 If CType(info.Control, ElrenexDataGrid).Tag = "1" Then
                     If i > 0 Then
-                        Dim btn As ElrenexDataGrid
-                        btn = info.Control
-                        NewTag = NextFreeTag(arrControls)
-                        btn.Tag = NewTag.ToString
+                        Dim grid As ElrenexDataGrid
+                        grid = info.Control
+                        grid.Tag = NextFreeTag(arrControls).ToString
                     End If
                     i = i + 1
                 End If
@@ -152,18 +148,18 @@ Partial Public Class ElrenexDataGrid
     End Sub
     Private Function NextFreeTag(ByVal Info() As ControlInfo) As Integer
         Dim ctlInfo As ControlInfo
-        Dim Inttag As Integer = 1
-        Dim g As Integer
+        Dim highestTag As Integer = 1
+        Dim gridTag As Integer
         For Each ctlInfo In Info
             If Not ctlInfo.Control Is Nothing Then
                 Try
-                    g = CInt(DirectCast(ctlInfo.Control, ElrenexDataGrid).Tag)
-                    If g > Inttag Then Inttag = g
+                    gridTag = CInt(DirectCast(ctlInfo.Control, ElrenexDataGrid).Tag)
+                    If gridTag > highestTag Then highestTag = gridTag
                 Catch
                 End Try
             End If
         Next
-        Return Inttag + 1
+        Return highestTag + 1
     End Function
 
     Private Sub GetSelfRequests()
@@ -192,7 +188,7 @@ Partial Public Class ElrenexDataGrid
             If CurrRecord <= 0 Then CurrRecord = 1
 
             If Trim(mSC.Request.Item("Dorrimex" & mvarTag & "SQL")) <> "" Then
-                mvarSQL = CStr(mSC.Request.Item("Dorrimex" & mvarTag & "SQL"))
+                mvarSQL = mSC.Request.Item("Dorrimex" & mvarTag & "SQL")
             End If
 
             mbFormOneDisplay = False
@@ -238,10 +234,10 @@ Partial Public Class ElrenexDataGrid
                 If mbFormOneDisplay Then
                     CurrRecord = mvarRecordCount
                 Else
-                    Dim fval As Integer
-                    fval = mvarRecordCount Mod mvarRecordsPerPage
-                    If fval = 0 Then fval = mvarRecordsPerPage
-                    CurrRecord = mvarRecordCount - fval + 1
+                    Dim lastPageCount As Integer
+                    lastPageCount = mvarRecordCount Mod mvarRecordsPerPage
+                    If lastPageCount = 0 Then lastPageCount = mvarRecordsPerPage
+                    CurrRecord = mvarRecordCount - lastPageCount + 1
                 End If
             End If
             If CurrRecord <= 0 Then CurrRecord = 1
@@ -320,12 +316,12 @@ Partial Public Class ElrenexDataGrid
     Public Property LanguageString() As String
         Get
             Dim i As Integer
-            Dim myArr As String = ""
+            Dim strList As String = ""
             For i = 0 To UBound(mvarLangStrings)
-                myArr = myArr & mvarLangStrings(i) & ","
+                strList = strList & mvarLangStrings(i) & ","
             Next i
-            If myArr <> "" Then myArr = Left(myArr, Len(myArr) - 1)
-            LanguageString = myArr
+            If strList <> "" Then strList = Left(strList, Len(strList) - 1)
+            LanguageString = strList
         End Get
         Set(ByVal Value As String)
             'Turn string value into a array and assign to mvarlangstrings(12) As String
@@ -348,12 +344,12 @@ Partial Public Class ElrenexDataGrid
     Public Property LanguageBtnString() As String
         Get
             Dim i As Integer
-            Dim myArr As String = ""
+            Dim strList As String = ""
             For i = 0 To UBound(mvarLangBtnStrings)
-                myArr = myArr & mvarLangBtnStrings(i) & ","
+                strList = strList & mvarLangBtnStrings(i) & ","
             Next i
-            If myArr <> "" Then myArr = Left(myArr, Len(myArr) - 1)
-            LanguageBtnString = myArr
+            If strList <> "" Then strList = Left(strList, Len(strList) - 1)
+            LanguageBtnString = strList
         End Get
         Set(ByVal Value As String)
             Dim a As String() = Split(Value, ",")
@@ -374,12 +370,12 @@ Partial Public Class ElrenexDataGrid
     Public Property LangUpdString() As String
         Get
             Dim i As Integer
-            Dim myArr As String = ""
+            Dim strList As String = ""
             For i = 0 To UBound(mvarLangUpdStrings)
-                myArr = myArr & mvarLangUpdStrings(i) & ","
+                strList = strList & mvarLangUpdStrings(i) & ","
             Next i
-            If myArr <> "" Then myArr = Left(myArr, Len(myArr) - 1)
-            LangUpdString = myArr
+            If strList <> "" Then strList = Left(strList, Len(strList) - 1)
+            LangUpdString = strList
         End Get
         Set(ByVal Value As String)
             Dim a As String() = Split(Value, ",")
