@@ -578,13 +578,11 @@ ErrorHandler:
          End If
          Dim i As Integer
          Dim strList As String = String.Empty
-         Dim intCol As Integer
          For i = 0 To GridColumns.Count - 1
             If Not GridColumns(i).IsSortable Then
                ' Positions in the returned list are 1-based. For example, unsortable columns at
                ' indexes 0 and 2 give "1,3".
-               intCol = i + 1
-               strList = strList & intCol.ToString() & ","
+               strList = strList & (i + 1).ToString() & ","
             End If
          Next
          ' Returns an empty string when every column is sortable.
@@ -618,13 +616,11 @@ ErrorHandler:
          End If
          Dim i As Integer
          Dim strList As String = String.Empty
-         Dim intCol As Integer
          For i = 0 To GridColumns.Count - 1
             ' Same layout as GridColsNoSort: 1-based positions of the columns that do not wrap, or
             ' "" if every column wraps.
             If Not GridColumns(i).Wrap Then
-               intCol = i + 1
-               strList = strList & intCol.ToString() & ","
+               strList = strList & (i + 1).ToString() & ","
             End If
          Next
          If strList.Length > 1 Then
@@ -790,7 +786,6 @@ ErrorHandler:
     Description("")> _
    Default Public ReadOnly Property GridFormatCellFunction(ByVal Column As Integer) As String
       Get
-         Dim strRet As String
          Dim idx As Integer
          If GridColumns.Count = 0 Then
             If GridFormatCellExists(Column) Then
