@@ -11,7 +11,6 @@ Imports System.Web.HttpUtility
 Imports System.Web
 Imports Dorrimex.Internal
 Imports Dorrimex.WebControls.Design
-Imports Dorrimex.WebControls.UI
 
 Namespace WebControls
 Partial Public Class ElrenexDataGrid
@@ -337,9 +336,9 @@ Partial Public Class ElrenexDataGrid
     ''' border="1" width='80%' gives a Width of 80%.
     ''' </summary>
     Private Sub TransferTableTagToWidth(ByVal vdata As String)
-        Dim sWidth, sChar As String
+        Dim sWidth As String
         Dim i As Integer
-        Dim bExit As Boolean
+        Dim bContinue As Boolean
 
         sWidth = ""
         ' Uses the first occurrence of WIDTH anywhere in the string, matched case-insensitively.
@@ -361,16 +360,16 @@ Partial Public Class ElrenexDataGrid
                     Dim sTable As String 'remove leading spaces
                     sTable = Trim(Mid(vdata, i, Len(vdata) - i + 1))
                     i = 1
-                    bExit = True
+                    bContinue = True
                     ' Takes characters up to the next space or the end of the string. A quoted
                     ' value with a space inside is cut at the first space.
-                    Do While bExit
+                    Do While bContinue
                         sWidth = sWidth & Mid(sTable, i, 1)
                         i = i + 1
                         If i > Len(sTable) Then
-                            bExit = False
+                            bContinue = False
                         ElseIf Mid(sTable, i, 1) = " " Then
-                            bExit = False
+                            bContinue = False
                         End If
                     Loop
                 End If
@@ -390,7 +389,7 @@ Partial Public Class ElrenexDataGrid
     End Sub
 
     ''///////////////////////////////////////////////////////////////////
-    ''6 --- Page navigation bar display
+    '' Page navigation bar display
     ''///////////////////////////////////////////////////////////////////
     <Description("The placement of the page navigation bar"), _
     Category("Paging"), Editor(GetType(Dorrimex.ElrenexUITypeEditor.DisplayNavbarControlTypeEditor), GetType(Drawing.Design.UITypeEditor))> Public Property DisplayNavBar() As String
@@ -528,7 +527,7 @@ Partial Public Class ElrenexDataGrid
     ''' </summary>
     Public Sub SetGridFreeFormatCellByCol(ByVal Column As Integer, ByVal Value As String)
         On Error GoTo L0
-        Dim currUBound As Integer, iStart As Integer, i As Integer
+        Dim currUBound As Integer, i As Integer
         Dim sTrace As String
 
         sTrace = ""
@@ -572,7 +571,7 @@ L0:
     End Sub
     Public Sub SetGridFormatCellFunction(ByVal Column As Integer, ByVal Value As String)
         On Error GoTo L0
-        Dim currUBound As Integer, iStart As Integer
+        Dim currUBound As Integer
         Dim sTrace As String, i As Integer
 
         sTrace = ""
@@ -740,13 +739,13 @@ L0:
         If mCurrentRecord Is Nothing Then
             mCurrentRecord = New DataTable
             If reader IsNot Nothing Then
-                For i = 0 To CInt(reader.FieldCount - 1)
-                    mCurrentRecord.Columns.Add(CStr(reader.GetName(i)), reader.GetFieldType(i))
+                For i = 0 To reader.FieldCount - 1
+                    mCurrentRecord.Columns.Add(reader.GetName(i), reader.GetFieldType(i))
                 Next
             End If
         End If
         If reader IsNot Nothing Then
-            ReDim arrvalues(CInt(reader.FieldCount - 1))
+            ReDim arrvalues(reader.FieldCount - 1)
             Try
                 ' Read failures are swallowed, and the row is still added with whatever values
                 ' were filled in.
