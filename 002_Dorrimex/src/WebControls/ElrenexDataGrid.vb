@@ -177,7 +177,7 @@ Namespace WebControls
         Private mDataSource As Object
         Private mDataMember As String = String.Empty
         Private mDataSourceExternal As Boolean
-        Private mUseDataBinding As Object = False
+        Private mUseDataBinding As Boolean = False
 
         ' Collections of the columns and the url links data of this grid
         Private mColumns As DataColumnCollection
